@@ -1398,7 +1398,7 @@ Public Class Form1
                 If id = 0 Then '地球の初期化
                     planets(y, id) = New Planet(rot, elapsed, tm, mc, d, e, i, node, peri, med, an, per, a, mo, yr)
                 ElseIf id = 2 Then 'Moonの初期化
-                    planets(y, id) = New Planet(rot, elapsed, tm, add, planets(y, 0), True)
+                    planets(y, id) = New Planet(rot, elapsed, tm, 0, planets(y, 0), True)
                 ElseIf id < 16 Then '惑星の初期化
 
                     planets(y, id) = New Planet(rot, elapsed, tm, mc, d, e, i, node, peri, med, an, per, a, mo, yr, planets(y, 0))

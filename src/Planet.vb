@@ -250,9 +250,10 @@ Public Class Planet
 
         ' The first clause marks the body retrograde when its longitude one day earlier (elev0) is
         ' larger than now, e.g. 120.4 then 120.1. elev0 < 359 keeps a forward step across 0°, such
-        ' as 359.5 to 0.3, from counting as backward motion.
+        ' as 359.5 to 0.3, from counting as backward motion. The second clause marks a backward
+        ' step across 0°, such as 0.3 then 359.8.
         If (0 < elev0 - m_el And elev0 < 359) Or _
-           (elev0 - m_el < 0 And 359 < elev0 And m_el < 1) Then
+           (elev0 < 1 And 359 < m_el) Then
             m_rev = True
         End If
 
@@ -306,9 +307,9 @@ Public Class Planet
         ' the parts together, e.g. m_nday = 10.5 gives dd = 11 and hh = -12, which is 10.5 days.
         Dim dd As Double = Math.Ceiling(m_nday)
         Dim dr As Double = m_nday - dd                  '零点
-        Dim hh As Double = Math.Floor(dr * 24)
-        Dim mm As Double = Math.Floor(dr * 24 * 60) Mod 60
-        Dim ss As Double = Math.Floor(dr * 24 * 60 * 60) Mod 60
+        Dim hh As Double = Math.Truncate(dr * 24)
+        Dim mm As Double = Math.Truncate(dr * 24 * 60) Mod 60
+        Dim ss As Double = Math.Truncate(dr * 24 * 60 * 60) Mod 60
         Dim ts1 As New System.TimeSpan(CInt(dd), CInt(hh), CInt(mm), CInt(ss))
         Dim dat0170 As Date = dat0 + ts1
 
@@ -319,9 +320,9 @@ Public Class Planet
         Dim t0 As Double = djd / 365.25                 'ユリウス年
         Dim t1 As Double = t0 + (0.0317 * t0 + 1.43) * 0.000001     'ユリウス千年紀(がつく)
 
-        hh = Math.Floor(dr * 24)
-        mm = Math.Floor(dr * 24 * 60) Mod 60
-        ss = Math.Floor(dr * 24 * 60 * 60) Mod 60
+        hh = Math.Truncate(dr * 24)
+        mm = Math.Truncate(dr * 24 * 60) Mod 60
+        ss = Math.Truncate(dr * 24 * 60 * 60) Mod 60
         ts1 = New System.TimeSpan(CInt(dd), CInt(hh), CInt(mm), CInt(ss))
         dat0170 = dat0 + ts1
 
@@ -362,9 +363,10 @@ Public Class Planet
         If m_el < 0 Then m_el = m_el + 360
         Dim elev0 As Double = m_el
 
-        hh = Math.Floor(dr * 24)
-        mm = Math.Floor(dr * 24 * 60) Mod 60
-        ss = Math.Floor(dr * 24 * 60 * 60) Mod 60
+        dd = Math.Ceiling(m_nday)
+        hh = Math.Truncate(dr * 24)
+        mm = Math.Truncate(dr * 24 * 60) Mod 60
+        ss = Math.Truncate(dr * 24 * 60 * 60) Mod 60
         ts1 = New System.TimeSpan(CInt(dd), CInt(hh), CInt(mm), CInt(ss))
         dat0170 = dat0 + ts1
 
@@ -382,7 +384,7 @@ Public Class Planet
         '### 下記の判定が逆転するものを逆行とする
         '３６０度の回転をしている箇所を緩和する条件式に変更
         If (0 < elev0 - m_el And elev0 < 359) Or _
-           (elev0 - m_el < 0 And 359 < elev0 And m_el < 1) Then
+           (elev0 < 1 And 359 < m_el) Then
             m_rev = True
         End If
 
@@ -559,132 +561,132 @@ Public Class Planet
         ex = New Vector(3)
 
         ' ew is added inside the argument of the largest longitude term.
-        Dim ew As Double = 0.004 * Math.Sin(93.8 - 1.33 * t) + _
-                            0.002 * Math.Sin(248.6 - 19.34 * t) + _
-                            0.0006 * Math.Sin(66 + 0.2 * t) + _
-                            0.0006 * Math.Sin(249 - 19.3 * t)
+        Dim ew As Double = 0.004 * Math.Sin((93.8 - 1.33 * t) * CNST_DR) + _
+                            0.002 * Math.Sin((248.6 - 19.34 * t) * CNST_DR) + _
+                            0.0006 * Math.Sin((66 + 0.2 * t) * CNST_DR) + _
+                            0.0006 * Math.Sin((249 - 19.3 * t) * CNST_DR)
 
         ' 月の黄経
         ex.x(0) = 124.8754 + _
                   4812.67881 * t + _
-                  6.2887 * Math.Sin(338.915 + 4771.9886 * t + ew) + _
-                  1.274 * Math.Sin(107.248 - 4133.3526 * t) + _
-                  0.6583 * Math.Sin(51.668 + 8905.3422 * t) + _
-                  0.2136 * Math.Sin(317.831 + 9543.9773 * t) + _
-                  0.1856 * Math.Sin(176.531 + 359.9905 * t) + _
-                  0.1143 * Math.Sin(292.463 + 9664.0404 * t) + _
-                  0.0588 * Math.Sin(86.16 + 638.635 * t) + _
-                  0.0572 * Math.Sin(103.78 - 3773.363 * t) + _
-                  0.0533 * Math.Sin(30.58 + 13677.331 * t) + _
-                  0.0459 * Math.Sin(124.86 - 8545.352 * t) + _
-                  0.041 * Math.Sin(342.38 + 4411.998 * t) + _
-                  0.0348 * Math.Sin(25.83 + 4452.671 * t) + _
-                  0.0305 * Math.Sin(155.45 + 5131.979 * t) + _
-                  0.0153 * Math.Sin(240.79 + 758.698 * t) + _
-                  0.0125 * Math.Sin(271.38 + 14436.029 * t) + _
-                  0.011 * Math.Sin(226.45 - 4892.052 * t) + _
-                  0.0107 * Math.Sin(55.58 - 13038.696 * t) + _
-                  0.01 * Math.Sin(296.75 + 14315.966 * t) + _
-                  0.0085 * Math.Sin(34.5 - 8266.71 * t) + _
-                  0.0079 * Math.Sin(290.7 - 4493.34 * t) + _
-                  0.0068 * Math.Sin(228.2 + 9265.33 * t) + _
-                  0.0052 * Math.Sin(133.1 + 319.32 * t) + _
-                  0.005 * Math.Sin(202.4 + 4812.66 * t) + _
-                  0.0048 * Math.Sin(68.6 - 19.34 * t) + _
-                  0.004 * Math.Sin(34.1 + 13317.34 * t) + _
-                  0.004 * Math.Sin(9.5 + 18449.32 * t) + _
-                  0.004 * Math.Sin(93.8 - 1.33 * t) + _
-                  0.0039 * Math.Sin(103.3 + 17810.68 * t) + _
-                  0.0037 * Math.Sin(65.1 + 5410.62 * t) + _
-                  0.0027 * Math.Sin(321.3 + 9183.99 * t) + _
-                  0.0026 * Math.Sin(174.8 - 13797.39 * t) + _
-                  0.0024 * Math.Sin(82.7 + 998.63 * t) + _
-                  0.0024 * Math.Sin(4.7 + 9224.66 * t) + _
-                  0.0022 * Math.Sin(121.4 - 8185.36 * t) + _
-                  0.0021 * Math.Sin(134.4 + 9903.97 * t) + _
-                  0.0021 * Math.Sin(173.1 + 719.98 * t) + _
-                  0.0021 * Math.Sin(100.3 - 3413.37 * t) + _
-                  0.002 * Math.Sin(248.6 - 19.34 * t) + _
-                  0.0018 * Math.Sin(98.1 + 4013.29 * t) + _
-                  0.0016 * Math.Sin(344.1 + 18569.38 * t) + _
-                  0.0012 * Math.Sin(52.1 - 12678.71 * t) + _
-                  0.0011 * Math.Sin(250.3 + 19208.02 * t) + _
-                  0.0009 * Math.Sin(81 - 8586 * t) + _
-                  0.0008 * Math.Sin(207 + 14037.3 * t) + _
-                  0.0008 * Math.Sin(31 - 7906.7 * t) + _
-                  0.0007 * Math.Sin(346 + 4052 * t) + _
-                  0.0007 * Math.Sin(294 - 4853.3 * t) + _
-                  0.0007 * Math.Sin(90 + 278.6 * t) + _
-                  0.0006 * Math.Sin(237 + 1118.7 * t) + _
-                  0.0005 * Math.Sin(82 + 22582.7 * t) + _
-                  0.0005 * Math.Sin(276 + 19088 * t) + _
-                  0.0005 * Math.Sin(73 - 17450.7 * t) + _
-                  0.0005 * Math.Sin(112 + 5091.3 * t) + _
-                  0.0004 * Math.Sin(116 - 398.7 * t) + _
-                  0.0004 * Math.Sin(25 - 120.1 * t) + _
-                  0.0004 * Math.Sin(181 + 9584.7 * t) + _
-                  0.0004 * Math.Sin(18 + 720 * t) + _
-                  0.0003 * Math.Sin(60 - 3814 * t) + _
-                  0.0003 * Math.Sin(13 - 3494.7 * t) + _
-                  0.0003 * Math.Sin(13 + 18089.3 * t) + _
-                  0.0003 * Math.Sin(152 + 5492 * t) + _
-                  0.0003 * Math.Sin(317 - 40.7 * t) + _
-                  0.0003 * Math.Sin(348 + 23221.3 * t)
+                  6.2887 * Math.Sin((338.915 + 4771.9886 * t + ew) * CNST_DR) + _
+                  1.274 * Math.Sin((107.248 - 4133.3526 * t) * CNST_DR) + _
+                  0.6583 * Math.Sin((51.668 + 8905.3422 * t) * CNST_DR) + _
+                  0.2136 * Math.Sin((317.831 + 9543.9773 * t) * CNST_DR) + _
+                  0.1856 * Math.Sin((176.531 + 359.9905 * t) * CNST_DR) + _
+                  0.1143 * Math.Sin((292.463 + 9664.0404 * t) * CNST_DR) + _
+                  0.0588 * Math.Sin((86.16 + 638.635 * t) * CNST_DR) + _
+                  0.0572 * Math.Sin((103.78 - 3773.363 * t) * CNST_DR) + _
+                  0.0533 * Math.Sin((30.58 + 13677.331 * t) * CNST_DR) + _
+                  0.0459 * Math.Sin((124.86 - 8545.352 * t) * CNST_DR) + _
+                  0.041 * Math.Sin((342.38 + 4411.998 * t) * CNST_DR) + _
+                  0.0348 * Math.Sin((25.83 + 4452.671 * t) * CNST_DR) + _
+                  0.0305 * Math.Sin((155.45 + 5131.979 * t) * CNST_DR) + _
+                  0.0153 * Math.Sin((240.79 + 758.698 * t) * CNST_DR) + _
+                  0.0125 * Math.Sin((271.38 + 14436.029 * t) * CNST_DR) + _
+                  0.011 * Math.Sin((226.45 - 4892.052 * t) * CNST_DR) + _
+                  0.0107 * Math.Sin((55.58 - 13038.696 * t) * CNST_DR) + _
+                  0.01 * Math.Sin((296.75 + 14315.966 * t) * CNST_DR) + _
+                  0.0085 * Math.Sin((34.5 - 8266.71 * t) * CNST_DR) + _
+                  0.0079 * Math.Sin((290.7 - 4493.34 * t) * CNST_DR) + _
+                  0.0068 * Math.Sin((228.2 + 9265.33 * t) * CNST_DR) + _
+                  0.0052 * Math.Sin((133.1 + 319.32 * t) * CNST_DR) + _
+                  0.005 * Math.Sin((202.4 + 4812.66 * t) * CNST_DR) + _
+                  0.0048 * Math.Sin((68.6 - 19.34 * t) * CNST_DR) + _
+                  0.004 * Math.Sin((34.1 + 13317.34 * t) * CNST_DR) + _
+                  0.004 * Math.Sin((9.5 + 18449.32 * t) * CNST_DR) + _
+                  0.004 * Math.Sin((93.8 - 1.33 * t) * CNST_DR) + _
+                  0.0039 * Math.Sin((103.3 + 17810.68 * t) * CNST_DR) + _
+                  0.0037 * Math.Sin((65.1 + 5410.62 * t) * CNST_DR) + _
+                  0.0027 * Math.Sin((321.3 + 9183.99 * t) * CNST_DR) + _
+                  0.0026 * Math.Sin((174.8 - 13797.39 * t) * CNST_DR) + _
+                  0.0024 * Math.Sin((82.7 + 998.63 * t) * CNST_DR) + _
+                  0.0024 * Math.Sin((4.7 + 9224.66 * t) * CNST_DR) + _
+                  0.0022 * Math.Sin((121.4 - 8185.36 * t) * CNST_DR) + _
+                  0.0021 * Math.Sin((134.4 + 9903.97 * t) * CNST_DR) + _
+                  0.0021 * Math.Sin((173.1 + 719.98 * t) * CNST_DR) + _
+                  0.0021 * Math.Sin((100.3 - 3413.37 * t) * CNST_DR) + _
+                  0.002 * Math.Sin((248.6 - 19.34 * t) * CNST_DR) + _
+                  0.0018 * Math.Sin((98.1 + 4013.29 * t) * CNST_DR) + _
+                  0.0016 * Math.Sin((344.1 + 18569.38 * t) * CNST_DR) + _
+                  0.0012 * Math.Sin((52.1 - 12678.71 * t) * CNST_DR) + _
+                  0.0011 * Math.Sin((250.3 + 19208.02 * t) * CNST_DR) + _
+                  0.0009 * Math.Sin((81 - 8586 * t) * CNST_DR) + _
+                  0.0008 * Math.Sin((207 + 14037.3 * t) * CNST_DR) + _
+                  0.0008 * Math.Sin((31 - 7906.7 * t) * CNST_DR) + _
+                  0.0007 * Math.Sin((346 + 4052 * t) * CNST_DR) + _
+                  0.0007 * Math.Sin((294 - 4853.3 * t) * CNST_DR) + _
+                  0.0007 * Math.Sin((90 + 278.6 * t) * CNST_DR) + _
+                  0.0006 * Math.Sin((237 + 1118.7 * t) * CNST_DR) + _
+                  0.0005 * Math.Sin((82 + 22582.7 * t) * CNST_DR) + _
+                  0.0005 * Math.Sin((276 + 19088 * t) * CNST_DR) + _
+                  0.0005 * Math.Sin((73 - 17450.7 * t) * CNST_DR) + _
+                  0.0005 * Math.Sin((112 + 5091.3 * t) * CNST_DR) + _
+                  0.0004 * Math.Sin((116 - 398.7 * t) * CNST_DR) + _
+                  0.0004 * Math.Sin((25 - 120.1 * t) * CNST_DR) + _
+                  0.0004 * Math.Sin((181 + 9584.7 * t) * CNST_DR) + _
+                  0.0004 * Math.Sin((18 + 720 * t) * CNST_DR) + _
+                  0.0003 * Math.Sin((60 - 3814 * t) * CNST_DR) + _
+                  0.0003 * Math.Sin((13 - 3494.7 * t) * CNST_DR) + _
+                  0.0003 * Math.Sin((13 + 18089.3 * t) * CNST_DR) + _
+                  0.0003 * Math.Sin((152 + 5492 * t) * CNST_DR) + _
+                  0.0003 * Math.Sin((317 - 40.7 * t) * CNST_DR) + _
+                  0.0003 * Math.Sin((348 + 23221.3 * t) * CNST_DR)
 
         ' eb is added inside the argument of the largest latitude term.
-        Dim eb As Double = 0.0267 * Math.Sin(68.64 - 19.341 * t) + _
-                           0.0043 * Math.Sin(342 - 19.36 * t) + _
-                           0.004 * Math.Sin(93.8 - 1.33 * t) + _
-                           0.002 * Math.Sin(248.6 - 19.34 * t) + _
-                           0.0005 * Math.Sin(358 - 19.4 * t)
+        Dim eb As Double = 0.0267 * Math.Sin((68.64 - 19.341 * t) * CNST_DR) + _
+                           0.0043 * Math.Sin((342 - 19.36 * t) * CNST_DR) + _
+                           0.004 * Math.Sin((93.8 - 1.33 * t) * CNST_DR) + _
+                           0.002 * Math.Sin((248.6 - 19.34 * t) * CNST_DR) + _
+                           0.0005 * Math.Sin((358 - 19.4 * t) * CNST_DR)
         ' 月の黄緯
-        ex.x(1) = (5.1282 * Math.Sin(236.231 + 4832.0202 * t + eb) + _
-                   0.2806 * Math.Sin(215.147 + 9604.0088 * t) + _
-                   0.2777 * Math.Sin(77.316 + 60.0316 * t) + _
-                   0.1732 * Math.Sin(4.563 - 4073.322 * t) + _
-                   0.0554 * Math.Sin(308.98 + 8965.374 * t) + _
-                   0.0463 * Math.Sin(343.48 + 698.667 * t) + _
-                   0.0326 * Math.Sin(287.9 + 13737.362 * t) + _
-                   0.0172 * Math.Sin(194.06 + 14375.997 * t) + _
-                   0.0093 * Math.Sin(25.6 - 8845.31 * t) + _
-                   0.0088 * Math.Sin(98.4 - 4711.96 * t) + _
-                   0.0082 * Math.Sin(1.1 - 3713.33 * t) + _
-                   0.0043 * Math.Sin(322.4 + 5470.66 * t) + _
-                   0.0042 * Math.Sin(266.8 + 18509.35 * t) + _
-                   0.0034 * Math.Sin(188 - 4433.31 * t) + _
-                   0.0025 * Math.Sin(312.5 + 8605.38 * t) + _
-                   0.0022 * Math.Sin(291.4 + 13377.37 * t) + _
-                   0.0021 * Math.Sin(340 + 1058.66 * t) + _
-                   0.0019 * Math.Sin(218.6 + 9244.02 * t) + _
-                   0.0018 * Math.Sin(291.8 - 8206.68 * t) + _
-                   0.0018 * Math.Sin(52.8 + 5192.01 * t) + _
-                   0.0017 * Math.Sin(168.7 + 14496.06 * t) + _
-                   0.0016 * Math.Sin(73.8 + 420.02 * t) + _
-                   0.0015 * Math.Sin(262.1 + 9284.69 * t) + _
-                   0.0015 * Math.Sin(31.7 + 9964 * t) + _
-                   0.0014 * Math.Sin(260.8 - 299.96 * t) + _
-                   0.0013 * Math.Sin(239.7 + 4472.03 * t) + _
-                   0.0013 * Math.Sin(30.4 + 379.35 * t) + _
-                   0.0012 * Math.Sin(304.9 + 4812.68 * t) + _
-                   0.0012 * Math.Sin(12.4 - 4851.36 * t) + _
-                   0.0011 * Math.Sin(173 + 19147.99 * t) + _
-                   0.001 * Math.Sin(312.9 - 12978.66 * t) + _
-                   0.0008 * Math.Sin(1 + 17870.7 * t) + _
-                   0.0008 * Math.Sin(190 + 9724.1 * t) + _
-                   0.0007 * Math.Sin(22 + 13098.7 * t) + _
-                   0.0006 * Math.Sin(117 + 5590.7 * t) + _
-                   0.0006 * Math.Sin(47 - 13617.3 * t) + _
-                   0.0005 * Math.Sin(22 - 8485.3 * t) + _
-                   0.0005 * Math.Sin(150 + 4193.4 * t) + _
-                   0.0004 * Math.Sin(119 - 9483.9 * t) + _
-                   0.0004 * Math.Sin(246 + 23281.3 * t) + _
-                   0.0004 * Math.Sin(301 + 10242.6 * t) + _
-                   0.0004 * Math.Sin(126 + 9325.4 * t) + _
-                   0.0004 * Math.Sin(104 + 14097.4 * t) + _
-                   0.0003 * Math.Sin(340 + 22642.7 * t) + _
-                   0.0003 * Math.Sin(270 + 18149.4 * t) + _
-                   0.0003 * Math.Sin(358 - 3353.3 * t) + _
-                   0.0003 * Math.Sin(148 + 19268 * t))
+        ex.x(1) = (5.1282 * Math.Sin((236.231 + 4832.0202 * t + eb) * CNST_DR) + _
+                   0.2806 * Math.Sin((215.147 + 9604.0088 * t) * CNST_DR) + _
+                   0.2777 * Math.Sin((77.316 + 60.0316 * t) * CNST_DR) + _
+                   0.1732 * Math.Sin((4.563 - 4073.322 * t) * CNST_DR) + _
+                   0.0554 * Math.Sin((308.98 + 8965.374 * t) * CNST_DR) + _
+                   0.0463 * Math.Sin((343.48 + 698.667 * t) * CNST_DR) + _
+                   0.0326 * Math.Sin((287.9 + 13737.362 * t) * CNST_DR) + _
+                   0.0172 * Math.Sin((194.06 + 14375.997 * t) * CNST_DR) + _
+                   0.0093 * Math.Sin((25.6 - 8845.31 * t) * CNST_DR) + _
+                   0.0088 * Math.Sin((98.4 - 4711.96 * t) * CNST_DR) + _
+                   0.0082 * Math.Sin((1.1 - 3713.33 * t) * CNST_DR) + _
+                   0.0043 * Math.Sin((322.4 + 5470.66 * t) * CNST_DR) + _
+                   0.0042 * Math.Sin((266.8 + 18509.35 * t) * CNST_DR) + _
+                   0.0034 * Math.Sin((188 - 4433.31 * t) * CNST_DR) + _
+                   0.0025 * Math.Sin((312.5 + 8605.38 * t) * CNST_DR) + _
+                   0.0022 * Math.Sin((291.4 + 13377.37 * t) * CNST_DR) + _
+                   0.0021 * Math.Sin((340 + 1058.66 * t) * CNST_DR) + _
+                   0.0019 * Math.Sin((218.6 + 9244.02 * t) * CNST_DR) + _
+                   0.0018 * Math.Sin((291.8 - 8206.68 * t) * CNST_DR) + _
+                   0.0018 * Math.Sin((52.8 + 5192.01 * t) * CNST_DR) + _
+                   0.0017 * Math.Sin((168.7 + 14496.06 * t) * CNST_DR) + _
+                   0.0016 * Math.Sin((73.8 + 420.02 * t) * CNST_DR) + _
+                   0.0015 * Math.Sin((262.1 + 9284.69 * t) * CNST_DR) + _
+                   0.0015 * Math.Sin((31.7 + 9964 * t) * CNST_DR) + _
+                   0.0014 * Math.Sin((260.8 - 299.96 * t) * CNST_DR) + _
+                   0.0013 * Math.Sin((239.7 + 4472.03 * t) * CNST_DR) + _
+                   0.0013 * Math.Sin((30.4 + 379.35 * t) * CNST_DR) + _
+                   0.0012 * Math.Sin((304.9 + 4812.68 * t) * CNST_DR) + _
+                   0.0012 * Math.Sin((12.4 - 4851.36 * t) * CNST_DR) + _
+                   0.0011 * Math.Sin((173 + 19147.99 * t) * CNST_DR) + _
+                   0.001 * Math.Sin((312.9 - 12978.66 * t) * CNST_DR) + _
+                   0.0008 * Math.Sin((1 + 17870.7 * t) * CNST_DR) + _
+                   0.0008 * Math.Sin((190 + 9724.1 * t) * CNST_DR) + _
+                   0.0007 * Math.Sin((22 + 13098.7 * t) * CNST_DR) + _
+                   0.0006 * Math.Sin((117 + 5590.7 * t) * CNST_DR) + _
+                   0.0006 * Math.Sin((47 - 13617.3 * t) * CNST_DR) + _
+                   0.0005 * Math.Sin((22 - 8485.3 * t) * CNST_DR) + _
+                   0.0005 * Math.Sin((150 + 4193.4 * t) * CNST_DR) + _
+                   0.0004 * Math.Sin((119 - 9483.9 * t) * CNST_DR) + _
+                   0.0004 * Math.Sin((246 + 23281.3 * t) * CNST_DR) + _
+                   0.0004 * Math.Sin((301 + 10242.6 * t) * CNST_DR) + _
+                   0.0004 * Math.Sin((126 + 9325.4 * t) * CNST_DR) + _
+                   0.0004 * Math.Sin((104 + 14097.4 * t) * CNST_DR) + _
+                   0.0003 * Math.Sin((340 + 22642.7 * t) * CNST_DR) + _
+                   0.0003 * Math.Sin((270 + 18149.4 * t) * CNST_DR) + _
+                   0.0003 * Math.Sin((358 - 3353.3 * t) * CNST_DR) + _
+                   0.0003 * Math.Sin((148 + 19268 * t) * CNST_DR))
 
         ' 月の動径
         ex.x(2) = 0
