@@ -1680,9 +1680,9 @@ Public Class Form1
         ' - 09:00:00". VB Mod keeps the sign of the longitude, so a negative longitude takes the "
         ' + " branch, with the parts negated for display.
         dtm = (longitude1 Mod 180) / 360
-        hora = Math.Floor(dtm * 24)
-        minu = Math.Floor(dtm * 24 * 60) Mod 60
-        seco = Math.Floor(dtm * 24 * 60 * 60) Mod 60
+        hora = Math.Truncate(dtm * 24)
+        minu = Math.Truncate(dtm * 24 * 60) Mod 60
+        seco = Math.Truncate(dtm * 24 * 60 * 60) Mod 60
         If hora < 0 Or minu < 0 Or seco < 0 Then
             ' The outer chart's time line shows dat1 moved on by the animation time.
             gPic.DrawString(dt2.AddSeconds(time) & String.Format(" + {0:00}:{1:00}:{2:00}", -hora, -minu, -seco), fnt, Brushes.Black, 0, 480)
@@ -1972,9 +1972,9 @@ Public Class Form1
         gPic.DrawString("Outer Circle", fnt, Brushes.Black, 0, 470)
 
         dtm = (longitude1 Mod 180) / 360
-        hora = Math.Floor(dtm * 24)
-        minu = Math.Floor(dtm * 24 * 60) Mod 60
-        seco = Math.Floor(dtm * 24 * 60 * 60) Mod 60
+        hora = Math.Truncate(dtm * 24)
+        minu = Math.Truncate(dtm * 24 * 60) Mod 60
+        seco = Math.Truncate(dtm * 24 * 60 * 60) Mod 60
         If hora < 0 Or minu < 0 Or seco < 0 Then
             gPic.DrawString(dt2.AddSeconds(time) & String.Format(" + {0:00}:{1:00}:{2:00}", -hora, -minu, -seco), fnt, Brushes.Black, 0, 480)
         Else
@@ -1994,9 +1994,9 @@ Public Class Form1
         DrawDeg(gryo, sz.Width, 515, 20, False, gPic, fnt, ia)
 
         dtm = (longitude2 Mod 180) / 360
-        hora = Math.Floor(dtm * 24)
-        minu = Math.Floor(dtm * 24 * 60) Mod 60
-        seco = Math.Floor(dtm * 24 * 60 * 60) Mod 60
+        hora = Math.Truncate(dtm * 24)
+        minu = Math.Truncate(dtm * 24 * 60) Mod 60
+        seco = Math.Truncate(dtm * 24 * 60 * 60) Mod 60
         str = "Inner Circle"
         sz2 = gPic.MeasureString(str, fnt, 1000, stringf)
         gPic.DrawString(str, fnt, Brushes.Black, 540 - sz2.Width, 470)
@@ -2108,7 +2108,7 @@ Public Class Form1
 
         For i = 0 To 19
             If i = 0 Then
-                gPic.DrawLine(Pens.Gray, 540, 550, 540, 910)
+                gPic.DrawLine(Pens.Gray, 540, 530, 540, 910)
                 gPic.DrawLine(Pens.Gray, 160, 530, 540, 530)
 
             Else
