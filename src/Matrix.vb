@@ -780,13 +780,15 @@ Public Class Matrix
                 Return rmx
             Else
                 ' Index 0 is the homogeneous slot. Row 0 becomes the unit vector for index 0, and
-                ' each rotation row goes into rows 1..3 through ToHomo with its element 0 cleared.
+                ' each rotation row goes into rows 1..3 through ToHomo with its element 0 cleared and
+                ' its homogeneous flag dropped, so products do not divide by that 0.
                 Dim tmx As New Matrix(4)
                 Dim m As Integer = Nothing
                 tmx.x(m) = tmx.x(m).UnitVec(m)
                 For m = Nothing To 2 Step 1
                     tmx.x(m + 1) = rmx.x(m).ToHomo()
                     tmx.x(m + 1).x(0) = Nothing
+                    tmx.x(m + 1).bHomo = False
                 Next
                 Return tmx
             End If

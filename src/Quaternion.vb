@@ -254,7 +254,7 @@ Public Class Quaternion
         theta = Math.Acos(cos)
         If dev = 0 Then
             'same
-            ret = Clone()
+            Return Clone()
         Else
             If cos < 0 Then
                 If theta > Math.PI / 2 Then
@@ -273,10 +273,10 @@ Public Class Quaternion
             End If
         End If
 
-        ret.q.x(0) = (Me.q.x(0) * s0 + q.q.x(0) * s1) * inv
-        ret.q.x(1) = (Me.q.x(1) * s0 + q.q.x(1) * s1) * inv
-        ret.q.x(2) = (Me.q.x(2) * s0 + q.q.x(2) * s1) * inv
-        ret.q.x(3) = (Me.q.x(3) * s0 + q.q.x(3) * s1) * inv
+        ret.q.x(0) = Me.q.x(0) * s0 + q.q.x(0) * s1 * inv
+        ret.q.x(1) = Me.q.x(1) * s0 + q.q.x(1) * s1 * inv
+        ret.q.x(2) = Me.q.x(2) * s0 + q.q.x(2) * s1 * inv
+        ret.q.x(3) = Me.q.x(3) * s0 + q.q.x(3) * s1 * inv
         Return ret
     End Function
     Public Function Slerp2(ByVal q As Quaternion, ByVal t As Double) As Quaternion

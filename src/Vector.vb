@@ -733,7 +733,7 @@ Public Class Vector
         dRet.q.x(0) = -x(0) * x(0)
         i = 1
         While i <= 3
-            sum += x(i) * x(i)
+            dRet.q.x(0) += x(i) * x(i)
             i += 1
         End While
         dRet.q.x(0) /= sum
