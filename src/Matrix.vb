@@ -486,7 +486,7 @@ Public Class Matrix
                 End If
             Next
         Next
-        imx00.SimEQ(k, m, dt)
+        imx00 = imx00.SimEQ(k, m, dt)
 
         For n = 0 To k - 1 Step 1
             For i = 0 To k - 1 Step 1
