@@ -37,7 +37,7 @@ Partial Class Form3
         Me.TextBox1.ReadOnly = True
         Me.TextBox1.ScrollBars = System.Windows.Forms.ScrollBars.Vertical
         Me.TextBox1.Size = New System.Drawing.Size(559, 550)
-        Me.TextBox1.TabIndex = 0
+        Me.TextBox1.TabIndex = 1
         '
         'ButtonOK
         '
@@ -46,7 +46,7 @@ Partial Class Form3
         Me.ButtonOK.Location = New System.Drawing.Point(437, 568)
         Me.ButtonOK.Name = "ButtonOK"
         Me.ButtonOK.Size = New System.Drawing.Size(134, 29)
-        Me.ButtonOK.TabIndex = 1
+        Me.ButtonOK.TabIndex = 0
         Me.ButtonOK.Text = "OK"
         Me.ButtonOK.UseVisualStyleBackColor = True
         '
