@@ -1,5 +1,3 @@
-Imports System.Reflection
-
 ''' <summary>
 ''' Drives the program as a user does: a modal dialog is answered from Application.Idle, which its
 ''' own message loop raises once it is shown.
