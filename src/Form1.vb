@@ -52,7 +52,7 @@ Public Class Form1
         Catch ex As Exception
             ' A missing or unreadable file leaves a blank bitmap in the slot. Drawing still runs
             ' and that glyph simply does not show, since a new Bitmap starts fully transparent.
-            tip(0) = New Bitmap(PictureBoxHS.Width, PictureBoxHS.Height)
+            tip(0) = New Bitmap(256, 256)
         End Try
         Try
             Dim fs = New System.IO.FileStream("res\\sun.bmp", System.IO.FileMode.Open, System.IO.FileAccess.Read)
@@ -60,7 +60,7 @@ Public Class Form1
             fs.Close()
             tip(1) = bmp
         Catch ex As Exception
-            tip(1) = New Bitmap(PictureBoxHS.Width, PictureBoxHS.Height)
+            tip(1) = New Bitmap(256, 256)
         End Try
         Try
             Dim fs = New System.IO.FileStream("res\\moon.bmp", System.IO.FileMode.Open, System.IO.FileAccess.Read)
@@ -68,7 +68,7 @@ Public Class Form1
             fs.Close()
             tip(2) = bmp
         Catch ex As Exception
-            tip(2) = New Bitmap(PictureBoxHS.Width, PictureBoxHS.Height)
+            tip(2) = New Bitmap(256, 256)
         End Try
         Try
             Dim fs = New System.IO.FileStream("res\\mercury.bmp", System.IO.FileMode.Open, System.IO.FileAccess.Read)
@@ -76,7 +76,7 @@ Public Class Form1
             fs.Close()
             tip(3) = bmp
         Catch ex As Exception
-            tip(3) = New Bitmap(PictureBoxHS.Width, PictureBoxHS.Height)
+            tip(3) = New Bitmap(256, 256)
         End Try
         Try
             Dim fs = New System.IO.FileStream("res\\venus.bmp", System.IO.FileMode.Open, System.IO.FileAccess.Read)
@@ -84,7 +84,7 @@ Public Class Form1
             fs.Close()
             tip(4) = bmp
         Catch ex As Exception
-            tip(4) = New Bitmap(PictureBoxHS.Width, PictureBoxHS.Height)
+            tip(4) = New Bitmap(256, 256)
         End Try
         Try
             Dim fs = New System.IO.FileStream("res\\mars.bmp", System.IO.FileMode.Open, System.IO.FileAccess.Read)
@@ -92,7 +92,7 @@ Public Class Form1
             fs.Close()
             tip(5) = bmp
         Catch ex As Exception
-            tip(5) = New Bitmap(PictureBoxHS.Width, PictureBoxHS.Height)
+            tip(5) = New Bitmap(256, 256)
         End Try
         Try
             Dim fs = New System.IO.FileStream("res\\jupiter.bmp", System.IO.FileMode.Open, System.IO.FileAccess.Read)
@@ -100,7 +100,7 @@ Public Class Form1
             fs.Close()
             tip(6) = bmp
         Catch ex As Exception
-            tip(6) = New Bitmap(PictureBoxHS.Width, PictureBoxHS.Height)
+            tip(6) = New Bitmap(256, 256)
         End Try
         Try
             Dim fs = New System.IO.FileStream("res\\saturn.bmp", System.IO.FileMode.Open, System.IO.FileAccess.Read)
@@ -108,7 +108,7 @@ Public Class Form1
             fs.Close()
             tip(7) = bmp
         Catch ex As Exception
-            tip(7) = New Bitmap(PictureBoxHS.Width, PictureBoxHS.Height)
+            tip(7) = New Bitmap(256, 256)
         End Try
         Try
             Dim fs = New System.IO.FileStream("res\\uranus.bmp", System.IO.FileMode.Open, System.IO.FileAccess.Read)
@@ -116,7 +116,7 @@ Public Class Form1
             fs.Close()
             tip(8) = bmp
         Catch ex As Exception
-            tip(8) = New Bitmap(PictureBoxHS.Width, PictureBoxHS.Height)
+            tip(8) = New Bitmap(256, 256)
         End Try
         Try
             Dim fs = New System.IO.FileStream("res\\neptune.bmp", System.IO.FileMode.Open, System.IO.FileAccess.Read)
@@ -124,7 +124,7 @@ Public Class Form1
             fs.Close()
             tip(9) = bmp
         Catch ex As Exception
-            tip(9) = New Bitmap(PictureBoxHS.Width, PictureBoxHS.Height)
+            tip(9) = New Bitmap(256, 256)
         End Try
         Try
             Dim fs = New System.IO.FileStream("res\\pluto.bmp", System.IO.FileMode.Open, System.IO.FileAccess.Read)
@@ -132,7 +132,7 @@ Public Class Form1
             fs.Close()
             tip(10) = bmp
         Catch ex As Exception
-            tip(10) = New Bitmap(PictureBoxHS.Width, PictureBoxHS.Height)
+            tip(10) = New Bitmap(256, 256)
         End Try
         Try
             Dim fs = New System.IO.FileStream("res\\ceres.bmp", System.IO.FileMode.Open, System.IO.FileAccess.Read)
@@ -140,7 +140,7 @@ Public Class Form1
             fs.Close()
             tip(11) = bmp
         Catch ex As Exception
-            tip(11) = New Bitmap(PictureBoxHS.Width, PictureBoxHS.Height)
+            tip(11) = New Bitmap(256, 256)
         End Try
         Try
             Dim fs = New System.IO.FileStream("res\\pallas.bmp", System.IO.FileMode.Open, System.IO.FileAccess.Read)
@@ -148,7 +148,7 @@ Public Class Form1
             fs.Close()
             tip(12) = bmp
         Catch ex As Exception
-            tip(12) = New Bitmap(PictureBoxHS.Width, PictureBoxHS.Height)
+            tip(12) = New Bitmap(256, 256)
         End Try
         Try
             Dim fs = New System.IO.FileStream("res\\juno.bmp", System.IO.FileMode.Open, System.IO.FileAccess.Read)
@@ -156,7 +156,7 @@ Public Class Form1
             fs.Close()
             tip(13) = bmp
         Catch ex As Exception
-            tip(13) = New Bitmap(PictureBoxHS.Width, PictureBoxHS.Height)
+            tip(13) = New Bitmap(256, 256)
         End Try
         Try
             Dim fs = New System.IO.FileStream("res\\vesta.bmp", System.IO.FileMode.Open, System.IO.FileAccess.Read)
@@ -164,7 +164,7 @@ Public Class Form1
             fs.Close()
             tip(14) = bmp
         Catch ex As Exception
-            tip(14) = New Bitmap(PictureBoxHS.Width, PictureBoxHS.Height)
+            tip(14) = New Bitmap(256, 256)
         End Try
         Try
             Dim fs = New System.IO.FileStream("res\\chiron.bmp", System.IO.FileMode.Open, System.IO.FileAccess.Read)
@@ -172,7 +172,7 @@ Public Class Form1
             fs.Close()
             tip(15) = bmp
         Catch ex As Exception
-            tip(15) = New Bitmap(PictureBoxHS.Width, PictureBoxHS.Height)
+            tip(15) = New Bitmap(256, 256)
         End Try
         Try
             Dim fs = New System.IO.FileStream("res\\lilith.bmp", System.IO.FileMode.Open, System.IO.FileAccess.Read)
@@ -180,7 +180,7 @@ Public Class Form1
             fs.Close()
             tip(16) = bmp
         Catch ex As Exception
-            tip(16) = New Bitmap(PictureBoxHS.Width, PictureBoxHS.Height)
+            tip(16) = New Bitmap(256, 256)
         End Try
         Try
             Dim fs = New System.IO.FileStream("res\\dragonhead.bmp", System.IO.FileMode.Open, System.IO.FileAccess.Read)
@@ -188,7 +188,7 @@ Public Class Form1
             fs.Close()
             tip(17) = bmp
         Catch ex As Exception
-            tip(17) = New Bitmap(PictureBoxHS.Width, PictureBoxHS.Height)
+            tip(17) = New Bitmap(256, 256)
         End Try
         Try
             Dim fs = New System.IO.FileStream("res\\dragontail.bmp", System.IO.FileMode.Open, System.IO.FileAccess.Read)
@@ -196,7 +196,7 @@ Public Class Form1
             fs.Close()
             tip(18) = bmp
         Catch ex As Exception
-            tip(18) = New Bitmap(PictureBoxHS.Width, PictureBoxHS.Height)
+            tip(18) = New Bitmap(256, 256)
         End Try
         Try
             Dim fs = New System.IO.FileStream("res\\asc.bmp", System.IO.FileMode.Open, System.IO.FileAccess.Read)
@@ -204,7 +204,7 @@ Public Class Form1
             fs.Close()
             tip(19) = bmp
         Catch ex As Exception
-            tip(19) = New Bitmap(PictureBoxHS.Width, PictureBoxHS.Height)
+            tip(19) = New Bitmap(256, 256)
         End Try
         Try
             Dim fs = New System.IO.FileStream("res\\mc.bmp", System.IO.FileMode.Open, System.IO.FileAccess.Read)
@@ -212,7 +212,7 @@ Public Class Form1
             fs.Close()
             tip(20) = bmp
         Catch ex As Exception
-            tip(20) = New Bitmap(PictureBoxHS.Width, PictureBoxHS.Height)
+            tip(20) = New Bitmap(256, 256)
         End Try
         Try
             Dim fs = New System.IO.FileStream("res\\aries.bmp", System.IO.FileMode.Open, System.IO.FileAccess.Read)
@@ -220,7 +220,7 @@ Public Class Form1
             fs.Close()
             tip(21) = bmp
         Catch ex As Exception
-            tip(21) = New Bitmap(PictureBoxHS.Width, PictureBoxHS.Height)
+            tip(21) = New Bitmap(256, 256)
         End Try
         Try
             Dim fs = New System.IO.FileStream("res\\taurus.bmp", System.IO.FileMode.Open, System.IO.FileAccess.Read)
@@ -228,7 +228,7 @@ Public Class Form1
             fs.Close()
             tip(22) = bmp
         Catch ex As Exception
-            tip(22) = New Bitmap(PictureBoxHS.Width, PictureBoxHS.Height)
+            tip(22) = New Bitmap(256, 256)
         End Try
         Try
             Dim fs = New System.IO.FileStream("res\\gemini.bmp", System.IO.FileMode.Open, System.IO.FileAccess.Read)
@@ -236,7 +236,7 @@ Public Class Form1
             fs.Close()
             tip(23) = bmp
         Catch ex As Exception
-            tip(23) = New Bitmap(PictureBoxHS.Width, PictureBoxHS.Height)
+            tip(23) = New Bitmap(256, 256)
         End Try
         Try
             Dim fs = New System.IO.FileStream("res\\cancer.bmp", System.IO.FileMode.Open, System.IO.FileAccess.Read)
@@ -244,7 +244,7 @@ Public Class Form1
             fs.Close()
             tip(24) = bmp
         Catch ex As Exception
-            tip(24) = New Bitmap(PictureBoxHS.Width, PictureBoxHS.Height)
+            tip(24) = New Bitmap(256, 256)
         End Try
         Try
             Dim fs = New System.IO.FileStream("res\\leo.bmp", System.IO.FileMode.Open, System.IO.FileAccess.Read)
@@ -252,7 +252,7 @@ Public Class Form1
             fs.Close()
             tip(25) = bmp
         Catch ex As Exception
-            tip(25) = New Bitmap(PictureBoxHS.Width, PictureBoxHS.Height)
+            tip(25) = New Bitmap(256, 256)
         End Try
         Try
             Dim fs = New System.IO.FileStream("res\\virgo.bmp", System.IO.FileMode.Open, System.IO.FileAccess.Read)
@@ -260,7 +260,7 @@ Public Class Form1
             fs.Close()
             tip(26) = bmp
         Catch ex As Exception
-            tip(26) = New Bitmap(PictureBoxHS.Width, PictureBoxHS.Height)
+            tip(26) = New Bitmap(256, 256)
         End Try
         Try
             Dim fs = New System.IO.FileStream("res\\libra.bmp", System.IO.FileMode.Open, System.IO.FileAccess.Read)
@@ -268,7 +268,7 @@ Public Class Form1
             fs.Close()
             tip(27) = bmp
         Catch ex As Exception
-            tip(27) = New Bitmap(PictureBoxHS.Width, PictureBoxHS.Height)
+            tip(27) = New Bitmap(256, 256)
         End Try
         Try
             Dim fs = New System.IO.FileStream("res\\scorpio.bmp", System.IO.FileMode.Open, System.IO.FileAccess.Read)
@@ -276,7 +276,7 @@ Public Class Form1
             fs.Close()
             tip(28) = bmp
         Catch ex As Exception
-            tip(28) = New Bitmap(PictureBoxHS.Width, PictureBoxHS.Height)
+            tip(28) = New Bitmap(256, 256)
         End Try
         Try
             Dim fs = New System.IO.FileStream("res\\sagittarius.bmp", System.IO.FileMode.Open, System.IO.FileAccess.Read)
@@ -284,7 +284,7 @@ Public Class Form1
             fs.Close()
             tip(29) = bmp
         Catch ex As Exception
-            tip(29) = New Bitmap(PictureBoxHS.Width, PictureBoxHS.Height)
+            tip(29) = New Bitmap(256, 256)
         End Try
         Try
             Dim fs = New System.IO.FileStream("res\\capricorn.bmp", System.IO.FileMode.Open, System.IO.FileAccess.Read)
@@ -292,7 +292,7 @@ Public Class Form1
             fs.Close()
             tip(30) = bmp
         Catch ex As Exception
-            tip(30) = New Bitmap(PictureBoxHS.Width, PictureBoxHS.Height)
+            tip(30) = New Bitmap(256, 256)
         End Try
         Try
             Dim fs = New System.IO.FileStream("res\\aquarius.bmp", System.IO.FileMode.Open, System.IO.FileAccess.Read)
@@ -300,7 +300,7 @@ Public Class Form1
             fs.Close()
             tip(31) = bmp
         Catch ex As Exception
-            tip(31) = New Bitmap(PictureBoxHS.Width, PictureBoxHS.Height)
+            tip(31) = New Bitmap(256, 256)
         End Try
         Try
             Dim fs = New System.IO.FileStream("res\\pisces.bmp", System.IO.FileMode.Open, System.IO.FileAccess.Read)
@@ -308,7 +308,7 @@ Public Class Form1
             fs.Close()
             tip(32) = bmp
         Catch ex As Exception
-            tip(32) = New Bitmap(PictureBoxHS.Width, PictureBoxHS.Height)
+            tip(32) = New Bitmap(256, 256)
         End Try
 
         Try
@@ -317,7 +317,7 @@ Public Class Form1
             fs.Close()
             tip(33) = bmp
         Catch ex As Exception
-            tip(33) = New Bitmap(PictureBoxHS.Width, PictureBoxHS.Height)
+            tip(33) = New Bitmap(256, 256)
         End Try
         Try
             Dim fs = New System.IO.FileStream("res\\sextile.bmp", System.IO.FileMode.Open, System.IO.FileAccess.Read)
@@ -325,7 +325,7 @@ Public Class Form1
             fs.Close()
             tip(34) = bmp
         Catch ex As Exception
-            tip(34) = New Bitmap(PictureBoxHS.Width, PictureBoxHS.Height)
+            tip(34) = New Bitmap(256, 256)
         End Try
         Try
             Dim fs = New System.IO.FileStream("res\\square.bmp", System.IO.FileMode.Open, System.IO.FileAccess.Read)
@@ -333,7 +333,7 @@ Public Class Form1
             fs.Close()
             tip(35) = bmp
         Catch ex As Exception
-            tip(35) = New Bitmap(PictureBoxHS.Width, PictureBoxHS.Height)
+            tip(35) = New Bitmap(256, 256)
         End Try
         Try
             Dim fs = New System.IO.FileStream("res\\trine.bmp", System.IO.FileMode.Open, System.IO.FileAccess.Read)
@@ -341,7 +341,7 @@ Public Class Form1
             fs.Close()
             tip(36) = bmp
         Catch ex As Exception
-            tip(36) = New Bitmap(PictureBoxHS.Width, PictureBoxHS.Height)
+            tip(36) = New Bitmap(256, 256)
         End Try
         Try
             Dim fs = New System.IO.FileStream("res\\opposition.bmp", System.IO.FileMode.Open, System.IO.FileAccess.Read)
@@ -349,7 +349,7 @@ Public Class Form1
             fs.Close()
             tip(37) = bmp
         Catch ex As Exception
-            tip(37) = New Bitmap(PictureBoxHS.Width, PictureBoxHS.Height)
+            tip(37) = New Bitmap(256, 256)
         End Try
         Try
             Dim fs = New System.IO.FileStream("res\\semisextile.bmp", System.IO.FileMode.Open, System.IO.FileAccess.Read)
@@ -357,7 +357,7 @@ Public Class Form1
             fs.Close()
             tip(38) = bmp
         Catch ex As Exception
-            tip(38) = New Bitmap(PictureBoxHS.Width, PictureBoxHS.Height)
+            tip(38) = New Bitmap(256, 256)
         End Try
         Try
             Dim fs = New System.IO.FileStream("res\\semisquare.bmp", System.IO.FileMode.Open, System.IO.FileAccess.Read)
@@ -365,7 +365,7 @@ Public Class Form1
             fs.Close()
             tip(39) = bmp
         Catch ex As Exception
-            tip(39) = New Bitmap(PictureBoxHS.Width, PictureBoxHS.Height)
+            tip(39) = New Bitmap(256, 256)
         End Try
         Try
             Dim fs = New System.IO.FileStream("res\\quintile.bmp", System.IO.FileMode.Open, System.IO.FileAccess.Read)
@@ -373,7 +373,7 @@ Public Class Form1
             fs.Close()
             tip(40) = bmp
         Catch ex As Exception
-            tip(40) = New Bitmap(PictureBoxHS.Width, PictureBoxHS.Height)
+            tip(40) = New Bitmap(256, 256)
         End Try
         Try
             Dim fs = New System.IO.FileStream("res\\biquintile.bmp", System.IO.FileMode.Open, System.IO.FileAccess.Read)
@@ -381,7 +381,7 @@ Public Class Form1
             fs.Close()
             tip(41) = bmp
         Catch ex As Exception
-            tip(41) = New Bitmap(PictureBoxHS.Width, PictureBoxHS.Height)
+            tip(41) = New Bitmap(256, 256)
         End Try
         Try
             Dim fs = New System.IO.FileStream("res\\quincunx.bmp", System.IO.FileMode.Open, System.IO.FileAccess.Read)
@@ -389,7 +389,7 @@ Public Class Form1
             fs.Close()
             tip(42) = bmp
         Catch ex As Exception
-            tip(42) = New Bitmap(PictureBoxHS.Width, PictureBoxHS.Height)
+            tip(42) = New Bitmap(256, 256)
         End Try
 
 
