@@ -24,14 +24,17 @@ Public Class Matrix
             comp = comp Or 1 ' 行数か列数が違う
         End If
         Dim m As Integer
-        For m = 0 To lh.x.Length - 1
+        For m = 0 To Math.Min(lh.x.Length, rh.x.Length) - 1
             If lh.x(m) <> rh.x(m) Then
-                comp = comp Or (2 << m) ' m 行が違う
+                comp = comp Or (2 << Math.Min(m, 30)) ' m 行が違う
             End If
         Next
         Return comp
     End Function
     Public Overrides Function Equals(ByVal obj As Object) As Boolean
+        If Not TypeOf obj Is Matrix Then
+            Return False
+        End If
         Dim comp As Integer = CompareTo(obj)
         If comp = Nothing Then
             Return True
@@ -290,6 +293,9 @@ Public Class Matrix
         End If
         ' Back substitution only writes columns m..n-1, the right-hand sides, and leaves the
         ' packed L and U untouched.
+        If mx.x(m - 1).x(m - 1) = Nothing Then
+            Return 2
+        End If
         pivot = 1.0 / mx.x(m - 1).x(m - 1)
         For j = m To n - 1
             mx.x(m - 1).x(j) = mx.x(m - 1).x(j) * pivot

@@ -36,6 +36,9 @@ Public Class Quaternion
     End Function
     Public Overrides Function Equals(obj As Object) As Boolean
         Dim ret As Integer
+        If Not TypeOf obj Is Quaternion Then
+            Return False
+        End If
         ret = CompareTo(obj)
         If ret = 0 Then
             Return True
@@ -249,10 +252,10 @@ Public Class Quaternion
         Dim inv As Double
         inv = 1
         cos = Dot(q)
-        ' dev is the squared sine of the angle between the two.
+        ' dev is the squared sine of the angle between the two; rounding can take it below 0.
         dev = 1 - cos * cos
         theta = Math.Acos(cos)
-        If dev = 0 Then
+        If dev <= 0 Then
             'same
             Return Clone()
         Else

@@ -23,8 +23,8 @@ Public Class Vector
 
     ''' <summary>
     ''' Returns a bit mask: 1 when the flags differ, 2 when the lengths differ, and 4 &lt;&lt; i
-    ''' when component i differs. So (1, 2, 3) against (1, 5, 3) gives 8. The loop runs over lh's
-    ''' length, so rh must be at least as long or indexing throws.
+    ''' when component i differs (from i = 29 on, all share the top bit). So (1, 2, 3) against (1,
+    ''' 5, 3) gives 8. Only the components both vectors have are compared.
     ''' </summary>
     Public Function CompareTo(obj As Object) As Integer Implements IComparable.CompareTo
         Dim ret As Integer
@@ -41,15 +41,18 @@ Public Class Vector
         End If
 
         Dim i As Integer
-        For i = 0 To lh.x.Length - 1
+        For i = 0 To Math.Min(lh.x.Length, rh.x.Length) - 1
             If lh.x(i) <> rh.x(i) Then
-                ret = ret Or (4 << i)
+                ret = ret Or (4 << Math.Min(i, 29))
             End If
         Next
         Return ret
     End Function
     Public Overrides Function Equals(obj As Object) As Boolean
         Dim ret As Integer
+        If Not TypeOf obj Is Vector Then
+            Return False
+        End If
         ret = CompareTo(obj)
         If ret = 0 Then
             Return True
@@ -477,7 +480,8 @@ Public Class Vector
                 sign = -1
             End If
         End If
-        dRet = Dot(rh) / (Abs() * rh.Abs)
+        ' Rounding can take the ratio of (anti)parallel vectors just past ±1, where Acos gives NaN.
+        dRet = Math.Max(-1, Math.Min(1, Dot(rh) / (Abs() * rh.Abs)))
         Return Math.Acos(dRet) * sign
     End Function
     ''' <summary>
@@ -508,8 +512,8 @@ Public Class Vector
     End Function
     ''' <summary>
     ''' Rodrigues: v cos t + (k x v) sin t + k (k . v)(1 - cos t), with k the normalised axis read
-    ''' from axis.x(0) to x(2). Rotating (1, 0, 0) about (0, 0, 1) by pi/2 gives (0, 1, 0). A
-    ''' four-element input comes back with weight 1.
+    ''' from axis.x(0) to x(2), or from x(1) to x(3) of a homogeneous axis. Rotating (1, 0, 0)
+    ''' about (0, 0, 1) by pi/2 gives (0, 1, 0). A four-element input comes back with weight 1.
     ''' </summary>
     Public Function RotAxis(ByVal axis As Vector, ByVal theta As Double) As Vector       'only 3D or 3D homo
         If Not (x.Length = 3 Or x.Length = 4) Or x.Length <> axis.x.Length Then
@@ -519,6 +523,9 @@ Public Class Vector
         Dim bObjhomo As Vector = Me.Clone
         If bObjhomo.bHomo = True Then
             bObjhomo = bObjhomo.Homogeneous().ToNormal
+        End If
+        If axis.bHomo = True Then
+            axis = axis.Homogeneous().ToNormal
         End If
         '   Rodrigues' Formula
         axis = axis / axis.Abs
@@ -632,8 +639,9 @@ Public Class Vector
         End If
 
         ' Parallel or antiparallel unit directions would make the formulas below divide by zero.
-        ' The test is exact, so nearly parallel lines go on to the general branch.
-        If va.Dot(vb) * va.Dot(vb) = 1 Then
+        ' Rounding can leave the squared dot a few units in the last place off 1, so lines within
+        ' about 1e-6 rad of parallel count as parallel.
+        If Math.Abs(1 - va.Dot(vb) * va.Dot(vb)) < 0.000000000001 Then
             reta = a0
             retb = b0
             Return DistanceDotLine(b0, a0, a1)

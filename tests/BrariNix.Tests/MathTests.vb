@@ -39,13 +39,19 @@ Public Class MathTests
         AssertVec(V(0, 0, 1), a.Cross(b))
         Assert.Equal(Math.PI / 2, a.Theta(b), 0.000001)
         Assert.Equal(-Math.PI / 2, V(0, 1).Theta(V(1, 0)), 0.000001)
+        ' Rounding takes the cosine of these just past 1 and -1.
+        Assert.Equal(0.0, V(1, 1, 1).Theta(V(2, 2, 2)))
+        Assert.False(V(1, 1, 1).ThetaN(V(-1, -1, -1)))
         AssertVec(V(3, 0), V(3, 4).ProjectAxis(V(1, 0)))
         AssertVec(V(0, 1), V(1, 0).Rot(Math.PI / 2))
         AssertVec(V(0, 1, 0), a.RotAxis(V(0, 0, 1), Math.PI / 2))
+        AssertVec(V(1, 0, 1, 0), a.ToHomo().RotAxis(V(0, 0, 1).ToHomo(), Math.PI / 2))
         Assert.Equal(4.0, a.DistanceDotLine(V(3, 4), V(0, 0), V(1, 0)), 0.000001)
         Dim p As Vector = Nothing, q As Vector = Nothing
         Assert.Equal(1.0, a.DistancePointLineLine(p, q, V(0, 0, 0), V(1, 0, 0), V(0, 1, 1), V(0, 1, 2)), 0.000001)
         AssertVec(V(0, 1, 0), q)
+        ' Parallel lines whose unit directions give a squared dot a rounding step off 1.
+        Assert.Equal(Math.Sqrt(0.5), a.DistancePointLineLine(p, q, V(0, 0, 0), V(1, 1, 0), V(0, 1, 0), V(1, 2, 0)), 0.000001)
         Dim h = V(4, 5, 6).ToHomo()
         Assert.True(h.bHomo)
         AssertVec(V(1, 4, 5, 6), h)
@@ -65,6 +71,7 @@ Public Class MathTests
         Assert.Equal(5.0, dt, 0.000001)
         AssertMat(a, l * u)
         AssertMat(inverse, a.InverseMat(dt))
+        AssertMat(M({0.25}), M({4}).InverseMat(dt))
         Assert.Equal(5.0, a.DeterminMat(), 0.000001)
         ' A row swap flips the sign of the determinant.
         Assert.Equal(-1.0, M({0, 1}, {1, 0}).DeterminMat(), 0.000001)
@@ -117,6 +124,9 @@ Public Class MathTests
     Sub SlerpOfEqualAndOfOppositeSignQuaternions()
         Dim q = New Quaternion().RotAxis(V(0, 0, 1).ToHomo(), Math.PI / 2)
         AssertQ(q, q.Slerp(q, 0.3))
+        ' This turn's squared length rounds to just over 1.
+        Dim r = New Quaternion().RotAxis(V(0, 0, 1).ToHomo(), 2.1)
+        AssertQ(r, r.Slerp(r, 0.3))
         ' The negated 120 degree turn is the same rotation: the blend takes the shorter arc.
         Dim turn = New Quaternion().RotAxis(V(0, 0, 1).ToHomo(), 2 * Math.PI / 3) * -1.0
         AssertQ(New Quaternion(Math.Sqrt(0.75), 0, 0, 0.5), New Quaternion(1, 0, 0, 0).Slerp(turn, 0.5))
@@ -133,6 +143,8 @@ Public Class MathTests
         Dim zero As New Matrix(2)
         Dim l As New Matrix(2), u As New Matrix(2), dt As Double = 7
         AssertMat(zero, singular.LUDMat(l, u, dt))
+        ' Here only the last pivot comes out zero.
+        AssertMat(zero, M({1, 2}, {2, 4}).LUDMat(l, u, dt))
         Assert.Equal(7.0, dt)
         AssertMat(zero, singular.InverseMat(dt))
         Assert.Equal(0.0, dt)
@@ -142,6 +154,19 @@ Public Class MathTests
         AssertVec(V(0, 0), V(1, 2) + V(1, 2, 3))
         Dim notSquare = M({1, 2, 3}, {4, 5, 6})
         Assert.Equal(1, notSquare.EigenVec(1000, 0.0000000001, notSquare, New Vector(2), New Matrix(2)))
+    End Sub
+
+    <Fact>
+    Sub EqualsIsFalseForOtherShapesAndTypes()
+        Dim a = M({1, 2}, {3, 4})
+        Assert.True(a.Equals(M({1, 2}, {3, 4})))
+        Assert.False(a.Equals(M({1, 2})))
+        Assert.False(a.Equals(Nothing))
+        Assert.False(a.Equals(V(1, 2)))
+        Assert.False(V(1, 2).Equals(V(1)))
+        Assert.False(V(1, 2).Equals(Nothing))
+        Assert.False(V(1, 2).Equals("1, 2"))
+        Assert.False(New Quaternion().Equals(Nothing))
     End Sub
 
 End Class
