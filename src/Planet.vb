@@ -249,11 +249,11 @@ Public Class Planet
         ex.x(2) = ex.x(2) / CNST_DR
 
         ' The first clause marks the body retrograde when its longitude one day earlier (elev0) is
-        ' larger than now, e.g. 120.4 then 120.1. elev0 < 359 keeps a forward step across 0°, such
-        ' as 359.5 to 0.3, from counting as backward motion. The second clause marks a backward
+        ' larger than now, e.g. 120.4 then 120.1. A difference of 180 or more is a forward step
+        ' across 0°, such as 358.5 to 0.3, and does not count. The second clause marks a backward
         ' step across 0°, such as 0.3 then 359.8.
-        If (0 < elev0 - m_el And elev0 < 359) Or _
-           (elev0 < 1 And 359 < m_el) Then
+        If (0 < elev0 - m_el And elev0 - m_el < 180) Or _
+           (elev0 - m_el < -180) Then
             m_rev = True
         End If
 
@@ -383,8 +383,8 @@ Public Class Planet
 
         '### 下記の判定が逆転するものを逆行とする
         '３６０度の回転をしている箇所を緩和する条件式に変更
-        If (0 < elev0 - m_el And elev0 < 359) Or _
-           (elev0 < 1 And 359 < m_el) Then
+        If (0 < elev0 - m_el And elev0 - m_el < 180) Or _
+           (elev0 - m_el < -180) Then
             m_rev = True
         End If
 
