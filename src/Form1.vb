@@ -1126,15 +1126,17 @@ Public Class Form1
 
         ' dt is seconds of chart time per timer tick, negative to run backwards. Speed 1.0 gives
         ' 3600 s, one hour per tick. With the Timer's default 100 ms interval, that is ten hours
-        ' per second. Text that Double.Parse cannot read throws.
-        dt = -3600 * Double.Parse(TextBoxSpeed.Text)
+        ' per second. Text that Double.TryParse cannot read leaves dt as it was.
+        Dim speed As Double
+        If Double.TryParse(TextBoxSpeed.Text, speed) Then dt = -3600 * speed
 
     End Sub
 
     Private Sub Run()
 
         ' Forward twin of Rewind; same units and the same parse rule.
-        dt = 3600 * Double.Parse(TextBoxSpeed.Text)
+        Dim speed As Double
+        If Double.TryParse(TextBoxSpeed.Text, speed) Then dt = 3600 * speed
 
     End Sub
 
@@ -1217,8 +1219,8 @@ Public Class Form1
         '各星のハウス情報記録
         For i As Integer = 1 To 14
             ' House search runs from cusp j to cusp j + 1, with cusp 11 wrapping to cusp 0. When
-            ' the span passes 0°, dif is made positive and longitudes below 30 are raised by 360
-            ' to meet the raised end. Example: cusps 340 and 10 with a body at 5 test 365 against
+            ' the span passes 0°, dif is made positive and longitudes below its end are raised by
+            ' 360 to meet the raised end. Example: cusps 340 and 10 with a body at 5 test 365 against
             ' 340–370, giving house 12 (j = 11). ho keeps the house index 0–11.
             For j As Integer = 0 To 11
                 bl = False
@@ -1234,7 +1236,7 @@ Public Class Form1
                     bl = True
                 End If
                 asc = planets(0, i).m_el
-                If bl Then If asc < 30 Then asc += 360
+                If bl Then If asc < max Then asc += 360
                 If min <= asc And asc <= min + dif Then
                     ho(i - 1) = j
                     Exit For
@@ -1290,7 +1292,7 @@ Public Class Form1
                     bl = True
                 End If
                 asc = planets(1, i).m_el
-                If bl Then If asc < 30 Then asc += 360
+                If bl Then If asc < max Then asc += 360
                 If min <= asc And asc <= min + dif Then
                     ho(i - 1) = j
                     Exit For
@@ -1459,9 +1461,12 @@ Public Class Form1
 
         gPic.Dispose()
 
-        ' Each call makes a new bitmap; PictureBoxHS and chartBitmap both refer to it.
+        ' Each call makes a new bitmap; PictureBoxHS and chartBitmap both refer to it, and the
+        ' one shown before is released.
+        Dim old As Image = PictureBoxHS.Image
         PictureBoxHS.Image = bmp '表示
         Me.chartBitmap = bmp
+        If old IsNot Nothing Then old.Dispose()
 
     End Sub
 
@@ -2236,6 +2241,17 @@ Public Class Form1
     End Sub
 
     ''' <summary>
+    ''' True when body lies within orb of ref plus or minus angle, both in degrees, with the
+    ''' separation taken around the circle.
+    ''' </summary>
+    Private Function InAspect(ref As Double, body As Double, angle As Double, orb As Double) As Boolean
+
+        Dim sep As Double = Math.Abs(((body - ref) Mod 360 + 540) Mod 360 - 180)
+        Return angle - orb <= sep And sep <= angle + orb
+
+    End Function
+
+    ''' <summary>
     ''' Fills asp for both charts from the current planets. Make and FrameMove call it before
     ''' drawing.
     ''' </summary>
@@ -2265,34 +2281,28 @@ Public Class Form1
                                 ' hit only within the full orb gives the even code (k+1)*2, a wide
                                 ' one. Example: square k = 2, orb 5, second body at 100: a first
                                 ' body at 190 falls in 187.5–192.5 and gets 7; one at 194 falls
-                                ' only in 185–195 and gets 6. The windows are taken on the
-                                ' longitudes as stored. The loop does not stop, so a later k that
-                                ' also matches overwrites the code.
-                                If planets(m, j + 1).m_el + aasp(0, k) - aasp(1, k) / 2 <= planets(m, i + 1).m_el And planets(m, i + 1).m_el <= planets(m, j + 1).m_el + aasp(0, k) + aasp(1, k) / 2 Or
-                                    planets(m, j + 1).m_el - aasp(0, k) - aasp(1, k) / 2 <= planets(m, i + 1).m_el And planets(m, i + 1).m_el <= planets(m, j + 1).m_el - aasp(0, k) + aasp(1, k) / 2 Then
+                                ' only in 185–195 and gets 6. The windows are measured around
+                                ' the circle, so 358 and 2 are 4 apart. The loop does not stop,
+                                ' so a later k that also matches overwrites the code.
+                                If InAspect(planets(m, j + 1).m_el, planets(m, i + 1).m_el, aasp(0, k), aasp(1, k) / 2) Then
                                     asp(m, i, j) = (k + 1) * 2 + 1
-                                ElseIf planets(m, j + 1).m_el + aasp(0, k) - aasp(1, k) <= planets(m, i + 1).m_el And planets(m, i + 1).m_el <= planets(m, j + 1).m_el + aasp(0, k) + aasp(1, k) Or
-                                       planets(m, j + 1).m_el - aasp(0, k) - aasp(1, k) <= planets(m, i + 1).m_el And planets(m, i + 1).m_el <= planets(m, j + 1).m_el - aasp(0, k) + aasp(1, k) Then
+                                ElseIf InAspect(planets(m, j + 1).m_el, planets(m, i + 1).m_el, aasp(0, k), aasp(1, k)) Then
                                     asp(m, i, j) = (k + 1) * 2
                                 End If
                             Next ' for k
                         ElseIf j = 18 Then 'Asc
                             For k As Integer = 0 To 9
-                                If planets(m, 0).m_hs(0) + aasp(0, k) - aasp(1, k) / 2 <= planets(m, i + 1).m_el And planets(m, i + 1).m_el <= planets(m, 0).m_hs(0) + aasp(0, k) + aasp(1, k) / 2 Or
-                                     planets(m, 0).m_hs(0) - aasp(0, k) - aasp(1, k) / 2 <= planets(m, i + 1).m_el And planets(m, i + 1).m_el <= planets(m, 0).m_hs(0) - aasp(0, k) + aasp(1, k) / 2 Then
+                                If InAspect(planets(m, 0).m_hs(0), planets(m, i + 1).m_el, aasp(0, k), aasp(1, k) / 2) Then
                                     asp(m, i, j) = (k + 1) * 2 + 1
-                                ElseIf planets(m, 0).m_hs(0) + aasp(0, k) - aasp(1, k) <= planets(m, i + 1).m_el And planets(m, i + 1).m_el <= planets(m, 0).m_hs(0) + aasp(0, k) + aasp(1, k) Or
-                                       planets(m, 0).m_hs(0) - aasp(0, k) - aasp(1, k) <= planets(m, i + 1).m_el And planets(m, i + 1).m_el <= planets(m, 0).m_hs(0) - aasp(0, k) + aasp(1, k) Then
+                                ElseIf InAspect(planets(m, 0).m_hs(0), planets(m, i + 1).m_el, aasp(0, k), aasp(1, k)) Then
                                     asp(m, i, j) = (k + 1) * 2
                                 End If
                             Next ' for k
                         ElseIf j = 19 Then 'MC
                             For k As Integer = 0 To 9
-                                If planets(m, 0).m_hs(9) + aasp(0, k) - aasp(1, k) / 2 <= planets(m, i + 1).m_el And planets(m, i + 1).m_el <= planets(m, 0).m_hs(9) + aasp(0, k) + aasp(1, k) / 2 Or
-                                     planets(m, 0).m_hs(9) - aasp(0, k) - aasp(1, k) / 2 <= planets(m, i + 1).m_el And planets(m, i + 1).m_el <= planets(m, 0).m_hs(9) - aasp(0, k) + aasp(1, k) / 2 Then
+                                If InAspect(planets(m, 0).m_hs(9), planets(m, i + 1).m_el, aasp(0, k), aasp(1, k) / 2) Then
                                     asp(m, i, j) = (k + 1) * 2 + 1
-                                ElseIf planets(m, 0).m_hs(9) + aasp(0, k) - aasp(1, k) <= planets(m, i + 1).m_el And planets(m, i + 1).m_el <= planets(m, 0).m_hs(9) + aasp(0, k) + aasp(1, k) Or
-                                       planets(m, 0).m_hs(9) - aasp(0, k) - aasp(1, k) <= planets(m, i + 1).m_el And planets(m, i + 1).m_el <= planets(m, 0).m_hs(9) - aasp(0, k) + aasp(1, k) Then
+                                ElseIf InAspect(planets(m, 0).m_hs(9), planets(m, i + 1).m_el, aasp(0, k), aasp(1, k)) Then
                                     asp(m, i, j) = (k + 1) * 2
                                 End If
                             Next ' for k
@@ -2301,31 +2311,25 @@ Public Class Form1
                     ElseIf i = 18 Then 'Asc
                         If j < 18 Then
                             For k As Integer = 0 To 9
-                                If planets(m, j + 1).m_el + aasp(0, k) - aasp(1, k) / 2 <= planets(m, 0).m_hs(0) And planets(m, 0).m_hs(0) <= planets(m, j + 1).m_el + aasp(0, k) + aasp(1, k) / 2 Or
-                                    planets(m, j + 1).m_el - aasp(0, k) - aasp(1, k) / 2 <= planets(m, 0).m_hs(0) And planets(m, 0).m_hs(0) <= planets(m, j + 1).m_el - aasp(0, k) + aasp(1, k) / 2 Then
+                                If InAspect(planets(m, j + 1).m_el, planets(m, 0).m_hs(0), aasp(0, k), aasp(1, k) / 2) Then
                                     asp(m, i, j) = (k + 1) * 2 + 1
-                                ElseIf planets(m, j + 1).m_el + aasp(0, k) - aasp(1, k) <= planets(m, 0).m_hs(0) And planets(m, 0).m_hs(0) <= planets(m, j + 1).m_el + aasp(0, k) + aasp(1, k) Or
-                                       planets(m, j + 1).m_el - aasp(0, k) - aasp(1, k) <= planets(m, 0).m_hs(0) And planets(m, 0).m_hs(0) <= planets(m, j + 1).m_el - aasp(0, k) + aasp(1, k) Then
+                                ElseIf InAspect(planets(m, j + 1).m_el, planets(m, 0).m_hs(0), aasp(0, k), aasp(1, k)) Then
                                     asp(m, i, j) = (k + 1) * 2
                                 End If
                             Next ' for k
                         ElseIf j = 18 Then 'Asc
                             For k As Integer = 0 To 9
-                                If planets(m, 0).m_hs(0) + aasp(0, k) - aasp(1, k) / 2 <= planets(m, 0).m_hs(0) And planets(m, 0).m_hs(0) <= planets(m, 0).m_hs(0) + aasp(0, k) + aasp(1, k) / 2 Or
-                                    planets(m, 0).m_hs(0) - aasp(0, k) - aasp(1, k) / 2 <= planets(m, 0).m_hs(0) And planets(m, 0).m_hs(0) <= planets(m, 0).m_hs(0) - aasp(0, k) + aasp(1, k) / 2 Then
+                                If InAspect(planets(m, 0).m_hs(0), planets(m, 0).m_hs(0), aasp(0, k), aasp(1, k) / 2) Then
                                     asp(m, i, j) = (k + 1) * 2 + 1
-                                ElseIf planets(m, 0).m_hs(0) + aasp(0, k) - aasp(1, k) <= planets(m, 0).m_hs(0) And planets(m, 0).m_hs(0) <= planets(m, 0).m_hs(0) + aasp(0, k) + aasp(1, k) Or
-                                       planets(m, 0).m_hs(0) - aasp(0, k) - aasp(1, k) <= planets(m, 0).m_hs(0) And planets(m, 0).m_hs(0) <= planets(m, 0).m_hs(0) - aasp(0, k) + aasp(1, k) Then
+                                ElseIf InAspect(planets(m, 0).m_hs(0), planets(m, 0).m_hs(0), aasp(0, k), aasp(1, k)) Then
                                     asp(m, i, j) = (k + 1) * 2
                                 End If
                             Next ' for k
                         ElseIf j = 19 Then 'MC
                             For k As Integer = 0 To 9
-                                If planets(m, 0).m_hs(9) + aasp(0, k) - aasp(1, k) / 2 <= planets(m, 0).m_hs(0) And planets(m, 0).m_hs(0) <= planets(m, 0).m_hs(9) + aasp(0, k) + aasp(1, k) / 2 Or
-                                    planets(m, 0).m_hs(9) - aasp(0, k) - aasp(1, k) / 2 <= planets(m, 0).m_hs(0) And planets(m, 0).m_hs(0) <= planets(m, 0).m_hs(9) - aasp(0, k) + aasp(1, k) / 2 Then
+                                If InAspect(planets(m, 0).m_hs(9), planets(m, 0).m_hs(0), aasp(0, k), aasp(1, k) / 2) Then
                                     asp(m, i, j) = (k + 1) * 2 + 1
-                                ElseIf planets(m, 0).m_hs(9) + aasp(0, k) - aasp(1, k) <= planets(m, 0).m_hs(0) And planets(m, 0).m_hs(0) <= planets(m, 0).m_hs(9) + aasp(0, k) + aasp(1, k) Or
-                                       planets(m, 0).m_hs(9) - aasp(0, k) - aasp(1, k) <= planets(m, 0).m_hs(0) And planets(m, 0).m_hs(0) <= planets(m, 0).m_hs(9) - aasp(0, k) + aasp(1, k) Then
+                                ElseIf InAspect(planets(m, 0).m_hs(9), planets(m, 0).m_hs(0), aasp(0, k), aasp(1, k)) Then
                                     asp(m, i, j) = (k + 1) * 2
                                 End If
                             Next ' for k
@@ -2360,31 +2364,25 @@ Public Class Form1
                             ' Same window rule and codes as aspect(). The body tested comes from
                             ' the outer chart (row 0) and the reference it is measured from comes
                             ' from the inner chart (row 1).
-                            If planets(1, j + 1).m_el + aasp(0, k) - aasp(1, k) / 2 <= planets(0, i + 1).m_el And planets(0, i + 1).m_el <= planets(1, j + 1).m_el + aasp(0, k) + aasp(1, k) / 2 Or
-                                    planets(1, j + 1).m_el - aasp(0, k) - aasp(1, k) / 2 <= planets(0, i + 1).m_el And planets(0, i + 1).m_el <= planets(1, j + 1).m_el - aasp(0, k) + aasp(1, k) / 2 Then
+                            If InAspect(planets(1, j + 1).m_el, planets(0, i + 1).m_el, aasp(0, k), aasp(1, k) / 2) Then
                                 asp2(i, j) = (k + 1) * 2 + 1
-                            ElseIf planets(1, j + 1).m_el + aasp(0, k) - aasp(1, k) <= planets(0, i + 1).m_el And planets(0, i + 1).m_el <= planets(1, j + 1).m_el + aasp(0, k) + aasp(1, k) Or
-                                     planets(1, j + 1).m_el - aasp(0, k) - aasp(1, k) <= planets(0, i + 1).m_el And planets(0, i + 1).m_el <= planets(1, j + 1).m_el - aasp(0, k) + aasp(1, k) Then
+                            ElseIf InAspect(planets(1, j + 1).m_el, planets(0, i + 1).m_el, aasp(0, k), aasp(1, k)) Then
                                 asp2(i, j) = (k + 1) * 2
                             End If
                         Next ' for k
                     ElseIf j = 18 Then 'Asc
                         For k As Integer = 0 To 9
-                            If planets(1, 0).m_hs(0) + aasp(0, k) - aasp(1, k) / 2 <= planets(0, i + 1).m_el And planets(0, i + 1).m_el <= planets(1, 0).m_hs(0) + aasp(0, k) + aasp(1, k) / 2 Or
-                                     planets(1, 0).m_hs(0) - aasp(0, k) - aasp(1, k) / 2 <= planets(0, i + 1).m_el And planets(0, i + 1).m_el <= planets(1, 0).m_hs(0) - aasp(0, k) + aasp(1, k) / 2 Then
+                            If InAspect(planets(1, 0).m_hs(0), planets(0, i + 1).m_el, aasp(0, k), aasp(1, k) / 2) Then
                                 asp2(i, j) = (k + 1) * 2 + 1
-                            ElseIf planets(1, 0).m_hs(0) + aasp(0, k) - aasp(1, k) <= planets(0, i + 1).m_el And planets(0, i + 1).m_el <= planets(1, 0).m_hs(0) + aasp(0, k) + aasp(1, k) Or
-                                    planets(1, 0).m_hs(0) - aasp(0, k) - aasp(1, k) <= planets(0, i + 1).m_el And planets(0, i + 1).m_el <= planets(1, 0).m_hs(0) - aasp(0, k) + aasp(1, k) Then
+                            ElseIf InAspect(planets(1, 0).m_hs(0), planets(0, i + 1).m_el, aasp(0, k), aasp(1, k)) Then
                                 asp2(i, j) = (k + 1) * 2
                             End If
                         Next ' for k
                     ElseIf j = 19 Then 'MC
                         For k As Integer = 0 To 9
-                            If planets(1, 0).m_hs(9) + aasp(0, k) - aasp(1, k) / 2 <= planets(0, i + 1).m_el And planets(0, i + 1).m_el <= planets(1, 0).m_hs(9) + aasp(0, k) + aasp(1, k) / 2 Or
-                                     planets(1, 0).m_hs(9) - aasp(0, k) - aasp(1, k) / 2 <= planets(0, i + 1).m_el And planets(0, i + 1).m_el <= planets(1, 0).m_hs(9) - aasp(0, k) + aasp(1, k) / 2 Then
+                            If InAspect(planets(1, 0).m_hs(9), planets(0, i + 1).m_el, aasp(0, k), aasp(1, k) / 2) Then
                                 asp2(i, j) = (k + 1) * 2 + 1
-                            ElseIf planets(1, 0).m_hs(9) + aasp(0, k) - aasp(1, k) <= planets(0, i + 1).m_el And planets(0, i + 1).m_el <= planets(1, 0).m_hs(9) + aasp(0, k) + aasp(1, k) Or
-                                     planets(1, 0).m_hs(9) - aasp(0, k) - aasp(1, k) <= planets(0, i + 1).m_el And planets(0, i + 1).m_el <= planets(1, 0).m_hs(9) - aasp(0, k) + aasp(1, k) Then
+                            ElseIf InAspect(planets(1, 0).m_hs(9), planets(0, i + 1).m_el, aasp(0, k), aasp(1, k)) Then
                                 asp2(i, j) = (k + 1) * 2
                             End If
                         Next ' for k
@@ -2393,31 +2391,25 @@ Public Class Form1
                 ElseIf i = 18 Then 'Asc
                     If j < 18 Then
                         For k As Integer = 0 To 9
-                            If planets(1, j + 1).m_el + aasp(0, k) - aasp(1, k) / 2 <= planets(0, 0).m_hs(0) And planets(0, 0).m_hs(0) <= planets(1, j + 1).m_el + aasp(0, k) + aasp(1, k) / 2 Or
-                                     planets(1, j + 1).m_el - aasp(0, k) - aasp(1, k) / 2 <= planets(0, 0).m_hs(0) And planets(0, 0).m_hs(0) <= planets(1, j + 1).m_el - aasp(0, k) + aasp(1, k) / 2 Then
+                            If InAspect(planets(1, j + 1).m_el, planets(0, 0).m_hs(0), aasp(0, k), aasp(1, k) / 2) Then
                                 asp2(i, j) = (k + 1) * 2 + 1
-                            ElseIf planets(1, j + 1).m_el + aasp(0, k) - aasp(1, k) <= planets(0, 0).m_hs(0) And planets(0, 0).m_hs(0) <= planets(1, j + 1).m_el + aasp(0, k) + aasp(1, k) Or
-                                    planets(1, j + 1).m_el - aasp(0, k) - aasp(1, k) <= planets(0, 0).m_hs(0) And planets(0, 0).m_hs(0) <= planets(1, j + 1).m_el - aasp(0, k) + aasp(1, k) Then
+                            ElseIf InAspect(planets(1, j + 1).m_el, planets(0, 0).m_hs(0), aasp(0, k), aasp(1, k)) Then
                                 asp2(i, j) = (k + 1) * 2
                             End If
                         Next ' for k
                     ElseIf j = 18 Then 'Asc
                         For k As Integer = 0 To 9
-                            If planets(1, 0).m_hs(0) + aasp(0, k) - aasp(1, k) / 2 <= planets(0, 0).m_hs(0) And planets(0, 0).m_hs(0) <= planets(1, 0).m_hs(0) + aasp(0, k) + aasp(1, k) / 2 Or
-                                     planets(1, 0).m_hs(0) - aasp(0, k) - aasp(1, k) / 2 <= planets(0, 0).m_hs(0) And planets(0, 0).m_hs(0) <= planets(1, 0).m_hs(0) - aasp(0, k) + aasp(1, k) / 2 Then
+                            If InAspect(planets(1, 0).m_hs(0), planets(0, 0).m_hs(0), aasp(0, k), aasp(1, k) / 2) Then
                                 asp2(i, j) = (k + 1) * 2 + 1
-                            ElseIf planets(1, 0).m_hs(0) + aasp(0, k) - aasp(1, k) <= planets(0, 0).m_hs(0) And planets(0, 0).m_hs(0) <= planets(1, 0).m_hs(0) + aasp(0, k) + aasp(1, k) Or
-                                     planets(1, 0).m_hs(0) - aasp(0, k) - aasp(1, k) <= planets(0, 0).m_hs(0) And planets(0, 0).m_hs(0) <= planets(1, 0).m_hs(0) - aasp(0, k) + aasp(1, k) Then
+                            ElseIf InAspect(planets(1, 0).m_hs(0), planets(0, 0).m_hs(0), aasp(0, k), aasp(1, k)) Then
                                 asp2(i, j) = (k + 1) * 2
                             End If
                         Next ' for k
                     ElseIf j = 19 Then 'MC
                         For k As Integer = 0 To 9
-                            If planets(1, 0).m_hs(9) + aasp(0, k) - aasp(1, k) / 2 <= planets(0, 0).m_hs(0) And planets(0, 0).m_hs(0) <= planets(1, 0).m_hs(9) + aasp(0, k) + aasp(1, k) / 2 Or
-                                     planets(1, 0).m_hs(9) - aasp(0, k) - aasp(1, k) / 2 <= planets(0, 0).m_hs(0) And planets(0, 0).m_hs(0) <= planets(1, 0).m_hs(9) - aasp(0, k) + aasp(1, k) / 2 Then
+                            If InAspect(planets(1, 0).m_hs(9), planets(0, 0).m_hs(0), aasp(0, k), aasp(1, k) / 2) Then
                                 asp2(i, j) = (k + 1) * 2 + 1
-                            ElseIf planets(1, 0).m_hs(9) + aasp(0, k) - aasp(1, k) <= planets(0, 0).m_hs(0) And planets(0, 0).m_hs(0) <= planets(1, 0).m_hs(9) + aasp(0, k) + aasp(1, k) Or
-                                     planets(1, 0).m_hs(9) - aasp(0, k) - aasp(1, k) <= planets(0, 0).m_hs(0) And planets(0, 0).m_hs(0) <= planets(1, 0).m_hs(9) - aasp(0, k) + aasp(1, k) Then
+                            ElseIf InAspect(planets(1, 0).m_hs(9), planets(0, 0).m_hs(0), aasp(0, k), aasp(1, k)) Then
                                 asp2(i, j) = (k + 1) * 2
                             End If
                         Next ' for k
@@ -2426,31 +2418,25 @@ Public Class Form1
                 ElseIf i = 19 Then 'MC
                     If j < 18 Then
                         For k As Integer = 0 To 9
-                            If planets(1, j + 1).m_el + aasp(0, k) - aasp(1, k) / 2 <= planets(0, 0).m_hs(9) And planets(0, 0).m_hs(9) <= planets(1, j + 1).m_el + aasp(0, k) + aasp(1, k) / 2 Or
-                                                   planets(1, j + 1).m_el - aasp(0, k) - aasp(1, k) / 2 <= planets(0, 0).m_hs(9) And planets(0, 0).m_hs(9) <= planets(1, j + 1).m_el - aasp(0, k) + aasp(1, k) / 2 Then
+                            If InAspect(planets(1, j + 1).m_el, planets(0, 0).m_hs(9), aasp(0, k), aasp(1, k) / 2) Then
                                 asp2(i, j) = (k + 1) * 2 + 1
-                            ElseIf planets(1, j + 1).m_el + aasp(0, k) - aasp(1, k) <= planets(0, 0).m_hs(9) And planets(0, 0).m_hs(9) <= planets(1, j + 1).m_el + aasp(0, k) + aasp(1, k) Or
-                                             planets(1, j + 1).m_el - aasp(0, k) - aasp(1, k) <= planets(0, 0).m_hs(9) And planets(0, 0).m_hs(9) <= planets(1, j + 1).m_el - aasp(0, k) + aasp(1, k) Then
+                            ElseIf InAspect(planets(1, j + 1).m_el, planets(0, 0).m_hs(9), aasp(0, k), aasp(1, k)) Then
                                 asp2(i, j) = (k + 1) * 2
                             End If
                         Next ' for k
                     ElseIf j = 18 Then 'Asc
                         For k As Integer = 0 To 9
-                            If planets(1, 0).m_hs(0) + aasp(0, k) - aasp(1, k) / 2 <= planets(0, 0).m_hs(9) And planets(0, 0).m_hs(9) <= planets(1, 0).m_hs(0) + aasp(0, k) + aasp(1, k) / 2 Or
-                                                   planets(1, 0).m_hs(0) - aasp(0, k) - aasp(1, k) / 2 <= planets(0, 0).m_hs(9) And planets(0, 0).m_hs(9) <= planets(1, 0).m_hs(0) - aasp(0, k) + aasp(1, k) / 2 Then
+                            If InAspect(planets(1, 0).m_hs(0), planets(0, 0).m_hs(9), aasp(0, k), aasp(1, k) / 2) Then
                                 asp2(i, j) = (k + 1) * 2 + 1
-                            ElseIf planets(1, 0).m_hs(0) + aasp(0, k) - aasp(1, k) <= planets(0, 0).m_hs(9) And planets(0, 0).m_hs(9) <= planets(1, 0).m_hs(0) + aasp(0, k) + aasp(1, k) Or
-                                             planets(1, 0).m_hs(0) - aasp(0, k) - aasp(1, k) <= planets(0, 0).m_hs(9) And planets(0, 0).m_hs(9) <= planets(1, 0).m_hs(0) - aasp(0, k) + aasp(1, k) Then
+                            ElseIf InAspect(planets(1, 0).m_hs(0), planets(0, 0).m_hs(9), aasp(0, k), aasp(1, k)) Then
                                 asp2(i, j) = (k + 1) * 2
                             End If
                         Next ' for k
                     ElseIf j = 19 Then 'MC
                         For k As Integer = 0 To 9
-                            If planets(1, 0).m_hs(9) + aasp(0, k) - aasp(1, k) / 2 <= planets(0, 0).m_hs(9) And planets(0, 0).m_hs(9) <= planets(1, 0).m_hs(9) + aasp(0, k) + aasp(1, k) / 2 Or
-                                                   planets(1, 0).m_hs(9) - aasp(0, k) - aasp(1, k) / 2 <= planets(0, 0).m_hs(9) And planets(0, 0).m_hs(9) <= planets(1, 0).m_hs(9) - aasp(0, k) + aasp(1, k) / 2 Then
+                            If InAspect(planets(1, 0).m_hs(9), planets(0, 0).m_hs(9), aasp(0, k), aasp(1, k) / 2) Then
                                 asp2(i, j) = (k + 1) * 2 + 1
-                            ElseIf planets(1, 0).m_hs(9) + aasp(0, k) - aasp(1, k) <= planets(0, 0).m_hs(9) And planets(0, 0).m_hs(9) <= planets(1, 0).m_hs(9) + aasp(0, k) + aasp(1, k) Or
-                                             planets(1, 0).m_hs(9) - aasp(0, k) - aasp(1, k) <= planets(0, 0).m_hs(9) And planets(0, 0).m_hs(9) <= planets(1, 0).m_hs(9) - aasp(0, k) + aasp(1, k) Then
+                            ElseIf InAspect(planets(1, 0).m_hs(9), planets(0, 0).m_hs(9), aasp(0, k), aasp(1, k)) Then
                                 asp2(i, j) = (k + 1) * 2
                             End If
                         Next ' for k

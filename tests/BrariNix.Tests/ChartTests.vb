@@ -49,6 +49,10 @@ Public Class ChartTests
             Assert.Contains("Inner Circle を見ます", text)
             Make(form, J2000, 0, J2000, 0, singleWheel:=True)
             Assert.DoesNotContain("Inner Circle を見ます", Reading(form))
+            ' The twelfth house spans 0° and ends at 40°, and the Sun at 35° lies in it.
+            Planets(form)(0, 0).m_hs = {40.0, 70, 100, 130, 160, 190, 220, 250, 280, 310, 340, 350}
+            Planets(form)(0, 1).m_el = 35
+            Assert.Contains("第12ハウス には " & vbCrLf & "太陽,", Reading(form))
         End Using
     End Sub
 
@@ -67,6 +71,8 @@ Public Class ChartTests
             Assert.Equal(0.0, time Mod 7200)
             Dim shown = Chart(form)
             Pump(Function() Chart(form) IsNot shown)
+            ' The chart it replaced has been released.
+            Assert.Throws(Of ArgumentException)(Function() shown.Width)
             Assert.Equal(time, Field(form, "time"))
             Click(form, "ButtonRewind")
             Pump(Function() Field(form, "time") < time)
@@ -76,6 +82,21 @@ Public Class ChartTests
             ' The animated outer chart is the one Make gives for that moment.
             Make(form, J2000.AddSeconds(time), 0, J2000, 0)
             Assert.Equal(moon, Planets(form)(0, 2).m_el, 0.000001)
+            ' A speed that is not a number leaves the clock as it was.
+            Find(form, "TextBoxSpeed").Text = ""
+            Click(form, "ButtonRun")
+            Assert.Equal(0.0, Field(form, "dt"))
+        End Using
+    End Sub
+
+    <Fact>
+    Sub ConjunctionAcrossZeroDegreesIsInBothGrids()
+        Using form = Start()
+            ' 2015-03-20 11:00 UT: the Sun at 359.5, the Moon at 0.3.
+            Dim eclipse As New Date(2015, 3, 20, 11, 0, 0)
+            Make(form, eclipse, 0, eclipse, 0)
+            Assert.Equal(3, CType(Field(form, "asp"), Integer(,,))(0, 0, 1))
+            Assert.Equal(3, CType(Field(form, "asp2"), Integer(,))(0, 1))
         End Using
     End Sub
 
