@@ -1220,8 +1220,8 @@ Public Class Form1
         For i As Integer = 1 To 14
             ' House search runs from cusp j to cusp j + 1, with cusp 11 wrapping to cusp 0. When
             ' the span passes 0°, dif is made positive and longitudes below its end are raised by
-            ' 360 to meet the raised end. Example: cusps 340 and 10 with a body at 5 test 365 against
-            ' 340–370, giving house 12 (j = 11). ho keeps the house index 0–11.
+            ' 360 to meet the raised end. Example: cusps 340 and 10 with a body at 5 test 365
+            ' against 340–370, giving house 12 (j = 11). ho keeps the house index 0–11.
             For j As Integer = 0 To 11
                 bl = False
                 min = planets(0, 0).m_hs(j)
