@@ -30,7 +30,7 @@ Module Ui
         Dim form As New Form1
         ' A redraw takes longer than the 100 ms tick under Mono, and then DoEvents keeps firing the
         ' timer and never returns; a slower tick lets Pump look at the form between ticks.
-        CType(GetType(Form1).GetProperty("Timer1", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(form), Timer).Interval = 1000
+        CType(Field(form, "_Timer1"), Timer).Interval = 1000
         form.Show()
         Return form
     End Function
