@@ -264,7 +264,7 @@ Public Class Planet
                ByVal nday As Double, _
                ByVal dat0 As Date, _
                ByVal add As Double, _
-               ByVal earth As Planet, ByVal bbb As Boolean)
+               ByVal earth As Planet, ByVal moon As Boolean)
 
 #Region "基本データ作成"
         m_pno = pno                 '惑星番号
@@ -311,9 +311,9 @@ Public Class Planet
         Dim mm As Double = Math.Truncate(dr * 24 * 60) Mod 60
         Dim ss As Double = Math.Truncate(dr * 24 * 60 * 60) Mod 60
         Dim ts1 As New System.TimeSpan(CInt(dd), CInt(hh), CInt(mm), CInt(ss))
-        Dim dat0170 As Date = dat0 + ts1
+        Dim moment As Date = dat0 + ts1
 
-        Dim tt As TimeSpan = dat0170 - ref
+        Dim tt As TimeSpan = moment - ref
         Dim djd As Double = tt.TotalDays                'ユリウス通日
         ' t0 counts Julian years of 365.25 days since 1974-12-31 0:00, the value that InitMoon
         ' takes.
@@ -324,9 +324,9 @@ Public Class Planet
         mm = Math.Truncate(dr * 24 * 60) Mod 60
         ss = Math.Truncate(dr * 24 * 60 * 60) Mod 60
         ts1 = New System.TimeSpan(CInt(dd), CInt(hh), CInt(mm), CInt(ss))
-        dat0170 = dat0 + ts1
+        moment = dat0 + ts1
 
-        tt = dat0170 - ref
+        tt = moment - ref
         djd = tt.TotalDays                'ユリウス通日
         t0 = djd / 365.25                 'ユリウス年
         t1 = t0 + (0.0317 * t0 + 1.43) * 0.000001     'ユリウス千年紀(がつく)
@@ -347,9 +347,9 @@ Public Class Planet
         End If
 
         ts1 = New System.TimeSpan(CInt(dd), CInt(hh), CInt(mm), CInt(ss))
-        dat0170 = dat0 + ts1
+        moment = dat0 + ts1
 
-        tt = dat0170 - ref
+        tt = moment - ref
         djd = tt.TotalDays                'ユリウス通日
         t0 = djd / 365.25                 'ユリウス年
         t1 = t0 + (0.0317 * t0 + 1.43) * 0.000001     'ユリウス千年紀(がつく)
@@ -368,9 +368,9 @@ Public Class Planet
         mm = Math.Truncate(dr * 24 * 60) Mod 60
         ss = Math.Truncate(dr * 24 * 60 * 60) Mod 60
         ts1 = New System.TimeSpan(CInt(dd), CInt(hh), CInt(mm), CInt(ss))
-        dat0170 = dat0 + ts1
+        moment = dat0 + ts1
 
-        tt = dat0170 - ref
+        tt = moment - ref
         djd = tt.TotalDays                'ユリウス通日
         t0 = djd / 365.25                 'ユリウス年
         t1 = t0 + (0.0317 * t0 + 1.43) * 0.000001     'ユリウス千年紀(がつく)
@@ -494,13 +494,11 @@ Public Class Planet
         ' nday counts days from the base date of the rates below. At nday = 0, sw = 0 gives
         ' 120.53, and nday = 100 gives about 131.73. For any sw other than 0 to 4, m_el stays 0.
         If sw = 0 Then  '木星
-            Dim ref As New Date(1996, 7, 1)
             m_nperday = 0.11201902173913035
             m_el = (120.53 + m_nperday * nday) Mod 360 '黄経
             If m_el < 0 Then m_el = m_el + 360          '第2・第3象限の場合
             ex.x(0) = m_el
         ElseIf sw = 1 Then
-            Dim ref As New Date(1996, 7, 1)
             m_nperday = -0.05347826086956508
             m_el = (192.48 + m_nperday * nday) Mod 360 '黄経
             If m_el < 0 Then m_el = m_el + 360          '第2・第3象限の場合
@@ -509,7 +507,6 @@ Public Class Planet
             ' compared over time.
             m_rev = True
         ElseIf sw = 2 Then
-            Dim ref As New Date(1996, 7, 1)
             m_nperday = -0.05347826086956508
             ' The same track as sw = 1, shifted by 180° to the opposite point of the circle.
             m_el = (192.48 + m_nperday * nday + 180) Mod 360 '黄経
@@ -702,7 +699,7 @@ Public Class Planet
 
         Dim xx0 As New Vector(3)
         'ケプラー方程式を解く
-        Dim xx As Double = kepler(nday, xx0)
+        kepler(nday, xx0)
 
         'ベクトルに代入
         x0 = New Vector(3)
@@ -783,7 +780,6 @@ Public Class Planet
            + (0.3375 * e6) * Math.Sin(6 * mm) _
            + (0.36473524305555555 * e7) * Math.Sin(7 * mm)    'bb:離心近点離角の一般解
 
-        Dim cnt As Integer = 0
         ' Newton steps on E - e·sinE = M stop once a step is below 1e-7 rad. With e = 0 the first
         ' step is 0 and the loop exits at once.
         Do
@@ -792,7 +788,6 @@ Public Class Planet
             If Math.Abs(sx) < 0.0000001 Then
                 Exit Do
             End If
-            cnt = cnt + 1
         Loop
 
         Hsx = Math.Sqrt(1 - e2) * Math.Sin(bb) / (Math.Cos(bb) - m_e)
@@ -800,7 +795,6 @@ Public Class Planet
         ' As with the longitude, adding π when cosE - e < 0 puts the true anomaly in the right
         ' half of the circle.
         If Math.Cos(bb) - m_e < 0 Then ss = ss + Math.PI
-        Dim ve As Double = ss / CNST_DR
 
         ' Distance from the focus in AU, using r = a(1-e²)/(1+e·cos v). With e = 0 the distance is
         ' a at every angle.
@@ -832,10 +826,9 @@ Public Class Planet
         ' If xyz does not have three components, it is left unchanged.
         If xyz.x.Length <> 3 Then Exit Sub
 
-        Dim lpns As Double = 0.017453292519943              'rad:degree
-        Dim s As Double = m_s * lpns
-        Dim i As Double = m_i * lpns
-        Dim w As Double = m_w * lpns
+        Dim s As Double = m_s * CNST_DR
+        Dim i As Double = m_i * CNST_DR
+        Dim w As Double = m_w * CNST_DR
 
         Dim xc As New Vector(3)   'ecliptic_coordinateの座標(x,y,z)
 
