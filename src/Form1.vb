@@ -1113,10 +1113,7 @@ Public Class Form1
         DispText(f)
 
         ' The dialog's result is not used; the form is disposed once it closes.
-        Dim dr As System.Windows.Forms.DialogResult = f.ShowDialog()
-
-        If dr = System.Windows.Forms.DialogResult.OK Then
-        End If
+        f.ShowDialog()
 
         f.Dispose()
 
@@ -1526,8 +1523,8 @@ Public Class Form1
     ''' </summary>
     Private Sub DrawMountSingle(gPic As Graphics)
 
-        Dim eatc As Color
-        Dim eatc1 As Color
+        Dim colorLow As Color
+        Dim colorHigh As Color
         Dim ia As Imaging.ImageAttributes
         Dim i As Integer
         Dim j As Integer
@@ -1574,13 +1571,13 @@ Public Class Form1
             v0 = CirclePnt(180, planets(0, index + 21).m_el * CNST_DR)
 
             '透過色に したい色ピンク
-            eatc = System.Drawing.Color.FromArgb(245, 0, 245)
+            colorLow = System.Drawing.Color.FromArgb(245, 0, 245)
             '透過色（再描画用） 透過色にしたい色ピンク
-            eatc1 = System.Drawing.Color.FromArgb(255, 0, 255)
+            colorHigh = System.Drawing.Color.FromArgb(255, 0, 255)
             ' Pixels from (245,0,245) to (255,0,255) are drawn transparent. Glyphs are read as a
             ' 256×256 source and scaled into 32 px squares.
             ia = New Imaging.ImageAttributes
-            ia.SetColorKey(eatc, eatc1, System.Drawing.Imaging.ColorAdjustType.Default)
+            ia.SetColorKey(colorLow, colorHigh, System.Drawing.Imaging.ColorAdjustType.Default)
             '星座の絵描きなおし
             r = New Rectangle(CInt(v0.x(0)) - 16 + 240, CInt(v0.x(1)) - 16 + 240, 32, 32)
             gPic.DrawImage(tip(21 + index), r, 0, 0, 256, 256, GraphicsUnit.Pixel, ia)
@@ -1626,11 +1623,11 @@ Public Class Form1
         'ASC Mc
         v11 = CirclePnt(220, planets(0, 0).m_hs(0) * CNST_DR)
 
-        eatc = System.Drawing.Color.FromArgb(245, 0, 245)
+        colorLow = System.Drawing.Color.FromArgb(245, 0, 245)
         '透過色（再描画用） 透過色にしたい色ピンク
-        eatc1 = System.Drawing.Color.FromArgb(255, 0, 255)
+        colorHigh = System.Drawing.Color.FromArgb(255, 0, 255)
         ia = New Imaging.ImageAttributes
-        ia.SetColorKey(eatc, eatc1, Imaging.ColorAdjustType.Default)
+        ia.SetColorKey(colorLow, colorHigh, Imaging.ColorAdjustType.Default)
         'ASC
         r = New Rectangle(CInt(v11.x(0)) - 16 + 240, CInt(v11.x(1)) - 16 + 240, 32, 32)
         gPic.DrawImage(tip(19), r, 0, 0, 256, 256, GraphicsUnit.Pixel, ia)
@@ -1656,11 +1653,11 @@ Public Class Form1
 
             v00 = CirclePnt(140 + de, planets(0, j).m_el * CNST_DR)
 
-            eatc = System.Drawing.Color.FromArgb(245, 0, 245)
+            colorLow = System.Drawing.Color.FromArgb(245, 0, 245)
             '透過色（再描画用） 透過色にしたい色ピンク
-            eatc1 = System.Drawing.Color.FromArgb(255, 0, 255)
+            colorHigh = System.Drawing.Color.FromArgb(255, 0, 255)
             ia = New Imaging.ImageAttributes()
-            ia.SetColorKey(eatc, eatc1, Imaging.ColorAdjustType.Default)
+            ia.SetColorKey(colorLow, colorHigh, Imaging.ColorAdjustType.Default)
             r = New Rectangle(CInt(v00.x(0)) - 16 + 240, CInt(v00.x(1)) - 16 + 240, 32, 32)
             gPic.DrawImage(tip(j), r, 0, 0, 256, 256, GraphicsUnit.Pixel, ia)
 
@@ -1673,7 +1670,7 @@ Public Class Form1
         Dim hora As Double
         Dim minu As Double
         Dim seco As Double
-        Dim gryo As Double
+        Dim cusp As Double
         Dim str As String
         Dim stringf As New StringFormat
         Dim sz As SizeF
@@ -1695,17 +1692,17 @@ Public Class Form1
             gPic.DrawString(dt2.AddSeconds(time) & String.Format(" - {0:00}:{1:00}:{2:00}", hora, minu, seco), fnt, Brushes.Black, 0, 480)
         End If
 
-        gryo = planets(0, 0).m_hs(0)
-        str = String.Format("Asc = ")
+        cusp = planets(0, 0).m_hs(0)
+        str = "Asc = "
         sz = gPic.MeasureString(str, fnt, 1000, stringf)
         gPic.DrawString(str, fnt, Brushes.Black, 0, 495)
-        DrawDeg(gryo, sz.Width, 495, 19, False, gPic, fnt, ia)
+        DrawDeg(cusp, sz.Width, 495, 19, False, gPic, fnt, ia)
 
-        gryo = planets(0, 0).m_hs(9)
-        str = String.Format("Mc = ")
+        cusp = planets(0, 0).m_hs(9)
+        str = "Mc = "
         sz = gPic.MeasureString(str, fnt, 1000, stringf)
         gPic.DrawString(str, fnt, Brushes.Black, 0, 515)
-        DrawDeg(gryo, sz.Width, 515, 20, False, gPic, fnt, ia)
+        DrawDeg(cusp, sz.Width, 515, 20, False, gPic, fnt, ia)
 
         '---------- クロスしたところを塗る
         For i = 0 To 19
@@ -1740,7 +1737,6 @@ Public Class Form1
         Next
 
         '---------- 惑星とアスペクトを描く
-        Dim r530 As Integer
         Dim n As Integer
         Dim dg As Double
 
@@ -1749,8 +1745,7 @@ Public Class Form1
         ' steps below add Asc (tip(19)) and MC (tip(20)) in rows 18 and 19, matching asp indices
         ' 18 and 19.
         For i = 1 To 18 'ドラゴンヘッドドラゴンテイルまで
-            r530 = 530 + n * 20
-            r = New Rectangle(n * 20, r530, 20, 20)
+            r = New Rectangle(n * 20, 530 + n * 20, 20, 20)
             gPic.DrawImage(tip(i), r, 0, 0, 256, 256, GraphicsUnit.Pixel, ia)
             dg = planets(0, i).m_el
 
@@ -1760,17 +1755,17 @@ Public Class Form1
         Next
         r = New Rectangle(n * 20, 530 + n * 20, 20, 20)
         gPic.DrawImage(tip(i), r, 0, 0, 256, 256, GraphicsUnit.Pixel, ia)
-        gryo = planets(0, 0).m_hs(0)
+        cusp = planets(0, 0).m_hs(0)
 
-        DrawDeg(gryo, 25 + n * 20, 535 + n * 20, i, False, gPic, fnt, ia)
+        DrawDeg(cusp, 25 + n * 20, 535 + n * 20, i, False, gPic, fnt, ia)
 
         n += 1
         i += 1
         r = New Rectangle(n * 20, 530 + n * 20, 20, 20)
         gPic.DrawImage(tip(i), r, 0, 0, 256, 256, GraphicsUnit.Pixel, ia)
-        gryo = planets(0, 0).m_hs(9)
+        cusp = planets(0, 0).m_hs(9)
 
-        DrawDeg(gryo, 25 + n * 20, 535 + n * 20, i, False, gPic, fnt, ia)
+        DrawDeg(cusp, 25 + n * 20, 535 + n * 20, i, False, gPic, fnt, ia)
 
         n += 1
         i += 1
@@ -1800,8 +1795,8 @@ Public Class Form1
     ''' </summary>
     Private Sub DrawMountDouble(gPic As Graphics)
 
-        Dim eatc As Color
-        Dim eatc1 As Color
+        Dim colorLow As Color
+        Dim colorHigh As Color
         Dim ia As Imaging.ImageAttributes
         Dim i As Integer
         Dim j As Integer
@@ -1836,11 +1831,11 @@ Public Class Form1
                     v0 = CirclePnt(180, planets(0, index + 21).m_el * CNST_DR)
 
                     '透過色に したい色ピンク
-                    eatc = System.Drawing.Color.FromArgb(245, 0, 245)
+                    colorLow = System.Drawing.Color.FromArgb(245, 0, 245)
                     '透過色（再描画用） 透過色にしたい色ピンク
-                    eatc1 = System.Drawing.Color.FromArgb(255, 0, 255)
+                    colorHigh = System.Drawing.Color.FromArgb(255, 0, 255)
                     ia = New Imaging.ImageAttributes()
-                    ia.SetColorKey(eatc, eatc1, Imaging.ColorAdjustType.Default)
+                    ia.SetColorKey(colorLow, colorHigh, Imaging.ColorAdjustType.Default)
                     '星座の絵描きなおし
                     Dim r As Rectangle = New Rectangle(CInt(v0.x(0)) - 16 + 240, CInt(v0.x(1)) - 16 + 240, 32, 32)
                     gPic.DrawImage(tip(21 + index), r, 0, 0, 256, 256, GraphicsUnit.Pixel, ia)
@@ -1901,11 +1896,11 @@ Public Class Form1
             'ASC Mc
 
             v11 = CirclePnt(220 - m * 130, planets(m, 0).m_hs(0) * CNST_DR)
-            eatc = System.Drawing.Color.FromArgb(245, 0, 245)
+            colorLow = System.Drawing.Color.FromArgb(245, 0, 245)
             '透過色（再描画用） 透過色にしたい色ピンク
-            eatc1 = System.Drawing.Color.FromArgb(255, 0, 255)
+            colorHigh = System.Drawing.Color.FromArgb(255, 0, 255)
             ia = New Imaging.ImageAttributes()
-            ia.SetColorKey(eatc, eatc1, Imaging.ColorAdjustType.Default)
+            ia.SetColorKey(colorLow, colorHigh, Imaging.ColorAdjustType.Default)
             'ASC
             Dim r As Rectangle = New Rectangle(CInt(v11.x(0)) - 16 + 240, CInt(v11.x(1)) - 16 + 240, 32, 32)
             gPic.DrawImage(tip(19), r, 0, 0, 256, 256, GraphicsUnit.Pixel, ia)
@@ -1937,11 +1932,11 @@ Public Class Form1
                 ' shift.
                 Dim v00 As Vector = CirclePnt(140 + de - m * 80, planets(m, j).m_el * CNST_DR)
 
-                eatc = System.Drawing.Color.FromArgb(245, 0, 245)
+                colorLow = System.Drawing.Color.FromArgb(245, 0, 245)
                 '透過色（再描画用） 透過色にしたい色ピンク
-                eatc1 = System.Drawing.Color.FromArgb(255, 0, 255)
+                colorHigh = System.Drawing.Color.FromArgb(255, 0, 255)
                 ia = New Imaging.ImageAttributes()
-                ia.SetColorKey(eatc, eatc1, Imaging.ColorAdjustType.Default)
+                ia.SetColorKey(colorLow, colorHigh, Imaging.ColorAdjustType.Default)
 
                 Dim r As New Rectangle(CInt(v00.x(0)) - 16 + 240, CInt(v00.x(1)) - 16 + 240, 32, 32)
                 gPic.DrawImage(tip(j), r, 0, 0, 256, 256, GraphicsUnit.Pixel, ia)
@@ -1952,11 +1947,11 @@ Public Class Form1
 
         '---------- 経過時間と経度を記入
 
-        eatc = System.Drawing.Color.FromArgb(245, 0, 245)
+        colorLow = System.Drawing.Color.FromArgb(245, 0, 245)
         '透過色（再描画用） 透過色にしたい色ピンク
-        eatc1 = System.Drawing.Color.FromArgb(255, 0, 255)
+        colorHigh = System.Drawing.Color.FromArgb(255, 0, 255)
         ia = New Imaging.ImageAttributes()
-        ia.SetColorKey(eatc, eatc1, Imaging.ColorAdjustType.Default)
+        ia.SetColorKey(colorLow, colorHigh, Imaging.ColorAdjustType.Default)
 
         Dim dt2 As New Date(dat1.Year, dat1.Month, dat1.Day, dat1.Hour, dat1.Minute, dat1.Second)
         Dim fnt As Font
@@ -1964,7 +1959,7 @@ Public Class Form1
         Dim hora As Double
         Dim minu As Double
         Dim seco As Double
-        Dim gryo As Double
+        Dim cusp As Double
         Dim str As String
         Dim stringf As New StringFormat
         Dim sz As SizeF
@@ -1986,17 +1981,17 @@ Public Class Form1
             gPic.DrawString(dt2.AddSeconds(time) & String.Format(" - {0:00}:{1:00}:{2:00}", hora, minu, seco), fnt, Brushes.Black, 0, 480)
         End If
 
-        gryo = planets(0, 0).m_hs(0)
-        str = String.Format("Asc = ")
+        cusp = planets(0, 0).m_hs(0)
+        str = "Asc = "
         sz = gPic.MeasureString(str, fnt, 1000, stringf)
         gPic.DrawString(str, fnt, Brushes.Black, 0, 495)
-        DrawDeg(gryo, sz.Width, 495, 19, False, gPic, fnt, ia)
+        DrawDeg(cusp, sz.Width, 495, 19, False, gPic, fnt, ia)
 
-        gryo = planets(0, 0).m_hs(9)
-        str = String.Format("Mc = ")
+        cusp = planets(0, 0).m_hs(9)
+        str = "Mc = "
         sz = gPic.MeasureString(str, fnt, 1000, stringf)
         gPic.DrawString(str, fnt, Brushes.Black, 0, 515)
-        DrawDeg(gryo, sz.Width, 515, 20, False, gPic, fnt, ia)
+        DrawDeg(cusp, sz.Width, 515, 20, False, gPic, fnt, ia)
 
         dtm = (longitude2 Mod 180) / 360
         hora = Math.Truncate(dtm * 24)
@@ -2015,17 +2010,17 @@ Public Class Form1
             gPic.DrawString(str, fnt, Brushes.Black, 540 - sz2.Width, 480)
         End If
 
-        gryo = planets(1, 0).m_hs(0)
-        str = String.Format("Asc = ")
+        cusp = planets(1, 0).m_hs(0)
+        str = "Asc = "
         sz1 = gPic.MeasureString(str, fnt, 1000, stringf)
         gPic.DrawString(str, fnt, Brushes.Black, 490 - sz1.Width, 495)
-        DrawDeg(gryo, 490, 495, 19, True, gPic, fnt, ia)
+        DrawDeg(cusp, 490, 495, 19, True, gPic, fnt, ia)
 
-        gryo = planets(1, 0).m_hs(9)
-        str = String.Format("Mc = ")
+        cusp = planets(1, 0).m_hs(9)
+        str = "Mc = "
         sz1 = gPic.MeasureString(str, fnt, 1000, stringf)
         gPic.DrawString(str, fnt, Brushes.Black, 490 - sz1.Width, 515)
-        DrawDeg(gryo, 490, 515, 20, True, gPic, fnt, ia)
+        DrawDeg(cusp, 490, 515, 20, True, gPic, fnt, ia)
 
         '---------- クロスしたところを塗る
         For i = 0 To 19
@@ -2053,14 +2048,12 @@ Public Class Form1
         Next
 
         '---------- 惑星とアスペクトを描く
-        Dim r530 As Integer
         Dim n As Integer
         Dim dg As Double
 
         n = 0
         For i = 1 To 18 'ドラゴンヘッドドラゴンテイルまで
-            r530 = 530 + n * 20
-            Dim r As Rectangle = New Rectangle(n * 20, r530, 20, 20)
+            Dim r As Rectangle = New Rectangle(n * 20, 530 + n * 20, 20, 20)
             gPic.DrawImage(tip(i), r, 0, 0, 256, 256, GraphicsUnit.Pixel, ia)
             dg = planets(0, i).m_el
 
@@ -2070,17 +2063,17 @@ Public Class Form1
         Next
         Dim rec1 As New Rectangle(n * 20, 530 + n * 20, 20, 20)
         gPic.DrawImage(tip(i), rec1, 0, 0, 256, 256, GraphicsUnit.Pixel, ia)
-        gryo = planets(0, 0).m_hs(0)
+        cusp = planets(0, 0).m_hs(0)
 
-        DrawDeg(gryo, 25 + n * 20, 535 + n * 20, i, False, gPic, fnt, ia)
+        DrawDeg(cusp, 25 + n * 20, 535 + n * 20, i, False, gPic, fnt, ia)
 
         n += 1
         i += 1
         rec1 = New Rectangle(n * 20, 530 + n * 20, 20, 20)
         gPic.DrawImage(tip(i), rec1, 0, 0, 256, 256, GraphicsUnit.Pixel, ia)
-        gryo = planets(0, 0).m_hs(9)
+        cusp = planets(0, 0).m_hs(9)
 
-        DrawDeg(gryo, 25 + n * 20, 535 + n * 20, i, False, gPic, fnt, ia)
+        DrawDeg(cusp, 25 + n * 20, 535 + n * 20, i, False, gPic, fnt, ia)
 
         n += 1
         i += 1
@@ -2136,17 +2129,17 @@ Public Class Form1
         Next
         rec = New Rectangle(540 - (20 - n) * 20, 530 + n * 20, 20, 20)
         gPic.DrawImage(tip(i), rec, 0, 0, 256, 256, GraphicsUnit.Pixel, ia)
-        gryo = planets(1, 0).m_hs(0)
+        cusp = planets(1, 0).m_hs(0)
 
-        DrawDeg(gryo, 540 - (20 - n) * 20 - 50, 535 + n * 20, i, True, gPic, fnt, ia)
+        DrawDeg(cusp, 540 - (20 - n) * 20 - 50, 535 + n * 20, i, True, gPic, fnt, ia)
         n += 1
         i += 1
 
         rec = New Rectangle(540 - (20 - n) * 20, 530 + n * 20, 20, 20)
         gPic.DrawImage(tip(i), rec, 0, 0, 256, 256, GraphicsUnit.Pixel, ia)
-        gryo = planets(1, 0).m_hs(9)
+        cusp = planets(1, 0).m_hs(9)
 
-        DrawDeg(gryo, 540 - (20 - n) * 20 - 50, 535 + n * 20, i, True, gPic, fnt, ia)
+        DrawDeg(cusp, 540 - (20 - n) * 20 - 50, 535 + n * 20, i, True, gPic, fnt, ia)
         n += 1
         i += 1
 
@@ -2500,8 +2493,7 @@ Public Class Form1
         ' Reference moment for the day count passed to asc. FrameMove uses the same moment, and
         ' the two must stay equal or the animated houses would jump.
         Dim dt0 As New System.DateTime(1996, 7, 1, 0, 0, 0)
-        Dim datetime10 As System.TimeSpan = dat1 - dt0
-        Dim totalTerm As Double = datetime10.TotalDays
+        Dim totalTerm As Double = (dat1 - dt0).TotalDays
 
         ' The longitude offset is taken off the day count before asc is called, and is also passed
         ' to PlanetInit as add, so bodies and houses use the same shifted moment. Example: dat1
@@ -2515,21 +2507,18 @@ Public Class Form1
         ReDim planets(1, 32) '0:Outer, 1:Inner
         PlanetInit(32, 0, dat1, dtm)
 
-        Dim dt00 As New Date(dt0.Year, dt0.Month, dt0.Day, dt0.Hour, dt0.Minute, dt0.Second)
         ' house works from m_asc, so asc must run first.
-        planets(0, 0).asc(dt00.AddSeconds(totalTerm * 86400))
+        planets(0, 0).asc(dt0.AddSeconds(totalTerm * 86400))
         planets(0, 0).house(planets(0, 0).m_asc)
 
-        datetime10 = dat2 - dt0
-        totalTerm = datetime10.TotalDays
+        totalTerm = (dat2 - dt0).TotalDays
 
         dtm = (longitude2 Mod 180) / 360
         totalTerm = totalTerm - dtm
 
         PlanetInit(32, 1, dat2, dtm)
 
-        dt00 = New Date(dt0.Year, dt0.Month, dt0.Day, dt0.Hour, dt0.Minute, dt0.Second)
-        planets(1, 0).asc(dt00.AddSeconds(totalTerm * 86400))
+        planets(1, 0).asc(dt0.AddSeconds(totalTerm * 86400))
         planets(1, 0).house(planets(1, 0).m_asc)
 
         aspect()
@@ -2550,8 +2539,7 @@ Public Class Form1
         time += dt
 
         Dim dt0 As New System.DateTime(1996, 7, 1, 0, 0, 0)
-        Dim datetime10 As System.TimeSpan = dat1 - dt0
-        Dim totalTerm As Double = datetime10.TotalDays
+        Dim totalTerm As Double = (dat1 - dt0).TotalDays
 
         Dim dtm As Double = (longitude1 Mod 180) / 360
         ' time is in seconds; / 86400 turns it into days to match totalTerm.
