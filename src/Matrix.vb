@@ -17,7 +17,7 @@ Public Class Matrix
     ' 等しければ０を返す
     Public Function CompareTo(ByVal obj As Object) As Integer Implements IComparable.CompareTo
         Dim comp As Integer = 0
-        Dim lh As Matrix = CType(Me, Matrix)
+        Dim lh As Matrix = Me
         Dim rh As Matrix = CType(obj, Matrix)
         ' Or evaluates both sides, so both matrices need a row 0.
         If lh.x.Length <> rh.x.Length Or lh.x(0).x.Length <> rh.x(0).x.Length Then
@@ -36,14 +36,14 @@ Public Class Matrix
             Return False
         End If
         Dim comp As Integer = CompareTo(obj)
-        If comp = Nothing Then
+        If comp = 0 Then
             Return True
         Else : Return False
         End If
     End Function
     Public Shared Operator =(ByVal lh As Matrix, ByVal rh As Matrix) As Boolean
         Dim comp As Integer = lh.CompareTo(rh)
-        If comp = Nothing Then
+        If comp = 0 Then
             Return True
         Else : Return False
         End If
@@ -260,11 +260,11 @@ Public Class Matrix
             For k = 0 To m - 1 - 1
                 For i = k To m - 1
                     pivot = mx.x(i).x(k)
-                    If pivot <> Nothing Then
+                    If pivot <> 0 Then
                         Exit For
                     End If
                 Next
-                If pivot = Nothing Then
+                If pivot = 0 Then
                     Return 2
                 End If
                 ' Whole rows are swapped, starting from column 0, so the multipliers already
@@ -288,12 +288,12 @@ Public Class Matrix
                 Next
             Next
             If m = n Then
-                Return Nothing
+                Return 0
             End If
         End If
         ' Back substitution only writes columns m..n-1, the right-hand sides, and leaves the
         ' packed L and U untouched.
-        If mx.x(m - 1).x(m - 1) = Nothing Then
+        If mx.x(m - 1).x(m - 1) = 0 Then
             Return 2
         End If
         pivot = 1.0 / mx.x(m - 1).x(m - 1)
@@ -301,9 +301,9 @@ Public Class Matrix
             mx.x(m - 1).x(j) = mx.x(m - 1).x(j) * pivot
         Next
         If m = 1 Then
-            Return Nothing
+            Return 0
         End If
-        For k = m - 2 To Nothing Step -1
+        For k = m - 2 To 0 Step -1
             pivot = mx.x(k).x(k)
             For j = m To n - 1
                 det = 0.0
@@ -313,7 +313,7 @@ Public Class Matrix
                 mx.x(k).x(j) = (mx.x(k).x(j) - det) / pivot
             Next
         Next
-        Return Nothing
+        Return 0
     End Function
     ''' <summary>
     ''' Factors the row-swapped matrix into l (unit lower) and u (upper), and returns the inverse
@@ -325,7 +325,7 @@ Public Class Matrix
         Dim smxb As New Matrix(Me.x.Length, Me.x.Length * 2)
         Dim im As New Matrix(Me.x.Length, Me.x.Length)     ' 逆行列
 
-        Dim iex As Integer = Nothing
+        Dim iex As Integer = 0
         Dim i, j As Integer
         Dim b As Integer = Me.x.Length     ' 行数
         Dim k As Integer = b + b           ' 列数／＝行数＊２
@@ -337,13 +337,13 @@ Public Class Matrix
                 ElseIf j = i + b Then
                     smxb.x(i).x(j) = 1
                 Else
-                    smxb.x(i).x(j) = Nothing
+                    smxb.x(i).x(j) = 0
                 End If
             Next
         Next
 
         iy = SubLUD(smxb, b, k, iex)
-        If iy <> Nothing Then
+        If iy <> 0 Then
             Return im.ZeroMat()              ' 正則行列がない場合
         End If
 
@@ -352,19 +352,19 @@ Public Class Matrix
             For j = 0 To b - 1 Step 1
                 If j < i Then
                     l.x(i).x(j) = smxb.x(i).x(j)
-                    u.x(i).x(j) = Nothing
+                    u.x(i).x(j) = 0
                 ElseIf j = i Then
                     l.x(i).x(j) = 1
                     u.x(i).x(j) = smxb.x(i).x(j)
                     dt = dt * smxb.x(i).x(j)
                 Else
-                    l.x(i).x(j) = Nothing
+                    l.x(i).x(j) = 0
                     u.x(i).x(j) = smxb.x(i).x(j)
                 End If
             Next
         Next
         ' Each swap flips the sign. For [[0,1],[1,0]], one swap gives U diagonal 1, 1, so dt = -1.
-        If iex Mod 2 <> Nothing Then
+        If iex Mod 2 <> 0 Then
             dt = -dt
         End If
         For i = 0 To b - 1 Step 1
@@ -389,7 +389,7 @@ Public Class Matrix
         Dim a, amax, work As Double
         Dim k, i, j As Integer
         If m < 1 Or m > n Then
-            dt = Nothing
+            dt = 0
             Call simeqx.ZeroMat()
             Return simeqx
         End If
@@ -398,13 +398,13 @@ Public Class Matrix
         ' For example, [[2, 4]] gives [[1, 2]] and dt = 2.
         If m = 1 Then
             a = Me.x(0).x(0)
-            If a <> Nothing Then
+            If a <> 0 Then
                 For k = 0 To n - 1 Step 1
                     simeqx.x(0).x(k) = Me.x(0).x(k) / a
                 Next
                 dt = a
             Else
-                dt = Nothing
+                dt = 0
             End If
 
             Return simeqx
@@ -416,12 +416,12 @@ Public Class Matrix
             ' singular. simeqx is still all zero from its constructor.
             For i = k To m
                 If i = m Then
-                    dt = Nothing
+                    dt = 0
                     Call simeqx.ZeroMat()
                     Return simeqx
                 End If
                 amax = Me.x(i).x(k)
-                If amax <> Nothing Then
+                If amax <> 0 Then
                     Exit For
                 End If
             Next
@@ -449,7 +449,7 @@ Public Class Matrix
             For i = 0 To m - 1 Step 1
                 If k <> i Then
                     amax = Me.x(i).x(k)
-                    Me.x(i).x(k) = Nothing
+                    Me.x(i).x(k) = 0
                     For j = k + 1 To n - 1 Step 1
                         Me.x(i).x(j) = Me.x(i).x(j) - Me.x(k).x(j) * amax
                     Next
@@ -488,7 +488,7 @@ Public Class Matrix
                 If n = i Then
                     imx00.x(n).x(i + k) = 1
                 Else
-                    imx00.x(n).x(i + k) = Nothing
+                    imx00.x(n).x(i + k) = 0
                 End If
             Next
         Next
@@ -542,7 +542,7 @@ Public Class Matrix
         Dim mb As New Matrix(Me.x.Length, Me.x.Length)
         ' A singular matrix leaves the return value at its default 0, because LUDMat exits before
         ' assigning dt.
-        Dim mat As Matrix = Me.LUDMat(ma, mb, DeterminMat)
+        Me.LUDMat(ma, mb, DeterminMat)
         Return DeterminMat
     End Function
 #End Region
@@ -550,32 +550,32 @@ Public Class Matrix
     ' x の絶対値を求める関数
     Public Function fabs(ByVal x As Double) As Double
         Dim temp As Double = x
-        If temp < Nothing Then temp *= -1.0
+        If temp < 0 Then temp *= -1.0
         Return temp
     End Function
     ' コーディングは C 言語のテキストから引用した。
     Public Function Jacobi(ByVal n As Integer, ByVal ct As Integer, ByVal eps As Double, ByRef A As Matrix, ByRef A1 As Matrix, ByRef A2 As Matrix, ByRef X1 As Matrix, ByRef X2 As Matrix) As Integer
         Dim sum, alpha, beta, s, c As Double
-        Dim i, j, k As Integer
-        Dim count As Integer = Nothing                     ' 回転反復数
+        Dim i, j As Integer
+        Dim count As Integer = 0                     ' 回転反復数
         Dim check As Integer = 1                           ' rtn 値
 
         ' X1 を単位行列にする
         Dim ix, jx, p, q As Integer
-        p = Nothing : q = Nothing
+        p = 0 : q = 0
         For ix = 0 To n - 1 Step 1
             For jx = 0 To n - 1 Step 1
                 A1.x(ix).x(jx) = A.x(ix).x(jx)
-                X1.x(ix).x(jx) = Nothing
+                X1.x(ix).x(jx) = 0
             Next
             X1.x(ix).x(ix) = 1
         Next
 
         ' 非対角要素が eps より小さくなるまで、ヤコビ回転を繰り返す
-        Do While check > Nothing And count < ct
+        Do While check > 0 And count < ct
 
             ' 非対角要素の絶対値の最大値を求める
-            sum = Nothing
+            sum = 0
             ' Both triangles are scanned, and the strict > keeps the first of equal maxima.
             For ix = 0 To n - 1 Step 1
                 For jx = 0 To n - 1 Step 1
@@ -592,7 +592,7 @@ Public Class Matrix
             If sum < eps Then
                 ' An already diagonal matrix leaves sum at 0, so with eps > 0 the loop ends at
                 ' once.
-                check = Nothing
+                check = 0
             Else
                 ' ０でなければ、j 回目のヤコビ回転を行う Givens 回転
                 beta = -A1.x(p).x(q)
@@ -602,7 +602,7 @@ Public Class Matrix
                 ' is 1 and 3, the eigenvalues.
                 sum = fabs(alpha) / Math.Sqrt(beta * beta + alpha * alpha)
                 c = Math.Sqrt(0.5 * (1.0 - sum))
-                If beta * alpha < Nothing Then
+                If beta * alpha < 0 Then
                     c = -c   ' 必ずしも c < 0 としない
                 End If
                 s = Math.Sqrt(1.0 - c * c)
@@ -689,7 +689,7 @@ Public Class Matrix
                     Dim Y, im, X1, X2 As New Matrix(A.x.Length)
                     Dim n As Integer = A.x.Length                        ' 行列の次数
                     rtn = Jacobi(n, ct, eps, A, Y, im, X1, X2)
-                    If rtn = Nothing Then
+                    If rtn = 0 Then
                         Dim i, j As Integer
                         For i = 0 To n - 1 Step 1                ' 固有値の参照
                             det.x(i) = Y.x(i).x(i)
@@ -711,7 +711,7 @@ Public Class Matrix
         Dim eigen As New Matrix(Me.x.Length)
         Dim rtn As Integer = EigenVec(ct, eps, Me, det, eigen)    ' 戻り値が手掛かり
         Dim dmx As Matrix
-        If rtn <> Nothing Then
+        If rtn <> 0 Then
             dmx = New Matrix(Me.x.Length)
         Else : dmx = New Matrix(Me.x.Length)
             Dim m, n, i As Integer
@@ -737,7 +737,7 @@ Public Class Matrix
         Dim eigen As New Matrix(Me.x.Length)
         Dim rtn As Integer = EigenVec(ct, eps, Me, det, eigen)    ' 戻り値が手掛かり
         Dim dmx As Matrix
-        If rtn <> Nothing Then
+        If rtn <> 0 Then
             dmx = New Matrix(Me.x.Length)
         Else : dmx = New Matrix(Me.x.Length)
             Dim m, n As Integer
@@ -789,11 +789,11 @@ Public Class Matrix
                 ' each rotation row goes into rows 1..3 through ToHomo with its element 0 cleared and
                 ' its homogeneous flag dropped, so products do not divide by that 0.
                 Dim tmx As New Matrix(4)
-                Dim m As Integer = Nothing
+                Dim m As Integer = 0
                 tmx.x(m) = tmx.x(m).UnitVec(m)
-                For m = Nothing To 2 Step 1
+                For m = 0 To 2 Step 1
                     tmx.x(m + 1) = rmx.x(m).ToHomo()
-                    tmx.x(m + 1).x(0) = Nothing
+                    tmx.x(m + 1).x(0) = 0
                     tmx.x(m + 1).bHomo = False
                 Next
                 Return tmx
@@ -810,15 +810,15 @@ Public Class Matrix
     '
     '          この行列に対して同次座標化を行う。
     Public Function Homogeneous() As Matrix
-        Dim m As Integer = Nothing
-        Dim n As Integer = Nothing
+        Dim m As Integer = 0
+        Dim n As Integer = 0
         Dim hmx As New Matrix(Me.x.Length)
         hmx = hmx.UnitMat()
-        If Me.x(0).x(0) = Nothing Then   ' x.0.0=0 ならば単位行列を返す
+        If Me.x(0).x(0) = 0 Then   ' x.0.0=0 ならば単位行列を返す
             Return hmx
         Else
             For m = 1 To Me.x.Length - 1 Step 1
-                For n = Nothing To Me.x(0).x.Length - 1 Step 1
+                For n = 0 To Me.x(0).x.Length - 1 Step 1
                     hmx.x(m).x(n) = Me.x(m).x(n) / Me.x(0).x(0)
                 Next
             Next
@@ -919,7 +919,7 @@ Public Class Matrix
 
         For i = 1 To Me.x.Length - 1 Step 1
             tn = nrmx.x(i).x(0)
-            nrmx.x(i).x(0) = Nothing
+            nrmx.x(i).x(0) = 0
             nrmx.x(i) = nrmx.x(i).NormalVec()
             nrmx.x(i).x(0) = tn
         Next
