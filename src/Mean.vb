@@ -4,7 +4,7 @@ Public Class Mean
     Public thing As String
     Public body As String
     Public depend() As Integer
-    Public deacon() As Integer
+    Public decan() As Integer
     Public word(,) As String
 
     ''' <summary>
@@ -17,7 +17,7 @@ Public Class Mean
         Me.thing = t.Clone()
         Me.body = bd.Clone()
         Me.depend = dp.Clone()
-        Me.deacon = da.Clone()
+        Me.decan = da.Clone()
         Me.word = wd.Clone()
     End Sub
 End Class

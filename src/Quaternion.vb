@@ -297,12 +297,12 @@ Public Class Quaternion
     Public Function Sphere4D() As Vector
         Dim dRet As New Vector(4, True)
         Dim i As Integer
-        ' dHoge is sqrt(2(1 - w)), so w = 1 makes it 0 and the divisions give NaN or infinity. For
-        ' example, (0, 1, 0, 0) gives dHoge = sqrt 2 and the result (0.7071, 0.7071, 0, 0).
-        Dim dHoge As Double = Math.Sqrt(2 * (1 - q.x(0)))
-        dRet.x(0) = (1 - q.x(0)) / dHoge
+        ' dDenom is sqrt(2(1 - w)), so w = 1 makes it 0 and the divisions give NaN or infinity. For
+        ' example, (0, 1, 0, 0) gives dDenom = sqrt 2 and the result (0.7071, 0.7071, 0, 0).
+        Dim dDenom As Double = Math.Sqrt(2 * (1 - q.x(0)))
+        dRet.x(0) = (1 - q.x(0)) / dDenom
         For i = 1 To 3
-            dRet.x(i) = q.x(i) / dHoge
+            dRet.x(i) = q.x(i) / dDenom
         Next
 
         Return dRet

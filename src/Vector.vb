@@ -424,8 +424,7 @@ Public Class Vector
     ''' Unit direction from Me toward a: (0, 0) to (3, 4) gives (0.6, 0.8).
     ''' </summary>
     Public Function NormalVec(ByVal a As Vector) As Vector       '(this) ->  (normal vector) -> a
-        Dim hoge As Vector = a - Me
-        Return hoge.NormalVec
+        Return (a - Me).NormalVec
     End Function
     ''' <summary>
     ''' The weight is divided out and skipped, so homogeneous (2, 2, 4, 8) gives 1 + 4 + 16 = 21.
@@ -520,9 +519,9 @@ Public Class Vector
             Dim a As New Vector(x.Length, bHomo)        'Exception
             Return a
         End If
-        Dim bObjhomo As Vector = Me.Clone
-        If bObjhomo.bHomo = True Then
-            bObjhomo = bObjhomo.Homogeneous().ToNormal
+        Dim vObj As Vector = Me.Clone
+        If vObj.bHomo = True Then
+            vObj = vObj.Homogeneous().ToNormal
         End If
         If axis.bHomo = True Then
             axis = axis.Homogeneous().ToNormal
@@ -530,23 +529,23 @@ Public Class Vector
         '   Rodrigues' Formula
         axis = axis / axis.Abs
         Dim coefU(2) As Double
-        coefU(0) = bObjhomo.x(0)
-        coefU(1) = bObjhomo.x(1)
-        coefU(2) = bObjhomo.x(2)
+        coefU(0) = vObj.x(0)
+        coefU(1) = vObj.x(1)
+        coefU(2) = vObj.x(2)
         Dim vRetU As Vector = New Vector(coefU) * Math.Cos(theta)
 
         Dim coefV(2) As Double
         ' These three terms form the cross product k x v.
-        coefV(0) = -axis.x(2) * bObjhomo.x(1) + axis.x(1) * bObjhomo.x(2)
-        coefV(1) = axis.x(2) * bObjhomo.x(0) + -axis.x(0) * bObjhomo.x(2)
-        coefV(2) = -axis.x(1) * bObjhomo.x(0) + axis.x(0) * bObjhomo.x(1) + 0
+        coefV(0) = -axis.x(2) * vObj.x(1) + axis.x(1) * vObj.x(2)
+        coefV(1) = axis.x(2) * vObj.x(0) + -axis.x(0) * vObj.x(2)
+        coefV(2) = -axis.x(1) * vObj.x(0) + axis.x(0) * vObj.x(1) + 0
         Dim vRetV As Vector = New Vector(coefV) * Math.Sin(theta)
 
         Dim coefW(2) As Double
         ' Each row is k(i) times k . v.
-        coefW(0) = axis.x(0) * axis.x(0) * bObjhomo.x(0) + axis.x(0) * axis.x(1) * bObjhomo.x(1) + axis.x(0) * axis.x(2) * bObjhomo.x(2)
-        coefW(1) = axis.x(1) * axis.x(0) * bObjhomo.x(0) + axis.x(1) * axis.x(1) * bObjhomo.x(1) + axis.x(1) * axis.x(2) * bObjhomo.x(2)
-        coefW(2) = axis.x(2) * axis.x(0) * bObjhomo.x(0) + axis.x(2) * axis.x(1) * bObjhomo.x(1) + axis.x(2) * axis.x(2) * bObjhomo.x(2)
+        coefW(0) = axis.x(0) * axis.x(0) * vObj.x(0) + axis.x(0) * axis.x(1) * vObj.x(1) + axis.x(0) * axis.x(2) * vObj.x(2)
+        coefW(1) = axis.x(1) * axis.x(0) * vObj.x(0) + axis.x(1) * axis.x(1) * vObj.x(1) + axis.x(1) * axis.x(2) * vObj.x(2)
+        coefW(2) = axis.x(2) * axis.x(0) * vObj.x(0) + axis.x(2) * axis.x(1) * vObj.x(1) + axis.x(2) * axis.x(2) * vObj.x(2)
         Dim vRetW As Vector = New Vector(coefW) * (1 - Math.Cos(theta))
 
         Dim ret As Vector = vRetU + vRetV + vRetW
